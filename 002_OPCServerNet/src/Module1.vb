@@ -107,7 +107,7 @@ Module Module1
     Public EditShow As Boolean, IniWtVal As Boolean
 
     '常数
-    Public Delegate Sub WriteCallback(ByVal Itemhandle As Integer, ByRef newValue As Object, ByRef DeviceErrInt As Integer)
+    Public Delegate Sub WriteCallback(ByVal Itemhandle As Integer, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.Struct)> ByRef newValue As Object, ByRef DeviceErrInt As Integer)
     Public Delegate Sub UnknownItemCallback(ByRef Path As Byte, ByRef Item As Byte)
     Public WCB As WriteCallback
     Public UICB As UnknownItemCallback
@@ -274,15 +274,15 @@ Module Module1
                         '读写代码
                         Select Case .ReadArea
                             Case 0 '输入/输出线圈
-                                MyPlcDia = ModbusTCP.PlcClient.PlcMemory.Coil
+                                MyPlcDia = ModbusTCP.PlcClient.PlcMemory.DQ
                             Case 1 '输入/保持寄存器
-                                MyPlcDia = ModbusTCP.PlcClient.PlcMemory.Register
+                                MyPlcDia = ModbusTCP.PlcClient.PlcMemory.HR
                         End Select
                         Select Case .WriteArea
                             Case 0 '输入/输出线圈
-                                MyPlcDiaW = ModbusTCP.PlcClient.PlcMemory.Coil
+                                MyPlcDiaW = ModbusTCP.PlcClient.PlcMemory.DQ
                             Case 1 '输入/保持寄存器
-                                MyPlcDiaW = ModbusTCP.PlcClient.PlcMemory.Register
+                                MyPlcDiaW = ModbusTCP.PlcClient.PlcMemory.HR
                         End Select
                         ' Byte and word swap settings are applied on each new link, so changes to
                         ' the Ex fields take effect after the next reconnect.
@@ -309,7 +309,7 @@ Module Module1
                         ReDim ItemData(MyPlcLength - 1)
                         MyPlcStart = .WriteAdd + I * .CommWtLen '从0开始
                         '数据采集
-                        lReturn = PLC.CmdRead(.Handle, MyPlcDiaW, ModbusTCP.PlcClient.DataType.UInteger, MyPlcStart, MyPlcLength, ItemData)
+                        lReturn = PLC.CmdRead(.Handle, MyPlcDiaW, ModbusTCP.PlcClient.DataType.INT16, MyPlcStart, MyPlcLength, ItemData)
                         If lReturn <> 0 Then
                             If .Handle <> 0 Then PLC.DeLink(.Handle)
                             .PlcLink = False
@@ -349,7 +349,7 @@ Module Module1
                         ReDim ItemData(MyPlcLength - 1)
                         MyPlcStart = .ReadAdd + I * .CommRdLen '从0开始
                         '数据采集
-                        lReturn = PLC.CmdRead(.Handle, MyPlcDia, ModbusTCP.PlcClient.DataType.UInteger, MyPlcStart, MyPlcLength, ItemData)
+                        lReturn = PLC.CmdRead(.Handle, MyPlcDia, ModbusTCP.PlcClient.DataType.INT16, MyPlcStart, MyPlcLength, ItemData)
                         If lReturn <> 0 Then
                             If .Handle <> 0 Then PLC.DeLink(.Handle)
                             .PlcLink = False
@@ -383,7 +383,7 @@ Module Module1
                         ' writes staged by TagToPlc reach the PLC here.
                         System.Array.Copy(MyPlc(PlcNum).PDW, I * .CommWtLen, ItemData, 0, MyPlcLength)
                         '数据写入
-                        lReturn = PLC.CmdWrite(.Handle, MyPlcDiaW, ModbusTCP.PlcClient.DataType.UInteger, MyPlcStart, MyPlcLength, ItemData)
+                        lReturn = PLC.CmdWrite(.Handle, MyPlcDiaW, ModbusTCP.PlcClient.DataType.INT16, MyPlcStart, MyPlcLength, ItemData)
                         If lReturn <> 0 Then
                             If .Handle <> 0 Then PLC.DeLink(.Handle)
                             .PlcLink = False
@@ -746,7 +746,7 @@ aaa:
                     Case 3 'float
                         ItemValueInt32 = Int2ToDint(MyPlc(MyPlcIndex).PDW(MyTag(MyTagIndex).AddIndex + 1), MyPlc(MyPlcIndex).PDW(MyTag(MyTagIndex).AddIndex))
                         '转化为single
-                        lReturn = PLC.DataConvert(ModbusTCP.PlcClient.DataType.Int32, ItemValueInt32, ModbusTCP.PlcClient.DataType.Single, ItemValueSng)
+                        lReturn = PLC.DataConvert(ModbusTCP.PlcClient.DataType.DINT32, ItemValueInt32, ModbusTCP.PlcClient.DataType.REAL32, ItemValueSng)
                         If lReturn < 0 Then
                             Return False
                         End If
@@ -810,7 +810,7 @@ aaa:
                 Case 3 'float
                     ItemValueInt32 = Int2ToDint(MyPlc(MyPlcIndex).PDR(MyAddIndex), MyPlc(MyPlcIndex).PDR(MyAddIndex + 1))
                     '转化为single
-                    lReturn = PLC.DataConvert(ModbusTCP.PlcClient.DataType.Int32, ItemValueInt32, ModbusTCP.PlcClient.DataType.Single, ItemValueSng)
+                    lReturn = PLC.DataConvert(ModbusTCP.PlcClient.DataType.DINT32, ItemValueInt32, ModbusTCP.PlcClient.DataType.REAL32, ItemValueSng)
                     ' A failed float conversion ends the whole pass with False, which leaves
                     ' timUpTag stopped.
                     If lReturn < 0 Then
@@ -855,7 +855,7 @@ aaa:
                 Case 3 'Float
                     ItemValueSng = MyTag(Index).Value
                     '转换为整数
-                    PLC.DataConvert(ModbusTCP.PlcClient.DataType.Single, ItemValueSng, ModbusTCP.PlcClient.DataType.Int32, ItemValueInt32)
+                    PLC.DataConvert(ModbusTCP.PlcClient.DataType.REAL32, ItemValueSng, ModbusTCP.PlcClient.DataType.DINT32, ItemValueInt32)
                     '-----
                     DintToInt2(ItemValueInt32, MyPlc(MyPlcIndex).PDW(MyAddIndex), MyPlc(MyPlcIndex).PDW(MyAddIndex + 1))
             End Select
@@ -875,7 +875,7 @@ aaa:
                         Case 3 'Float
                             ItemValueSng = MyTag(MyTagIndex).Value
                             '转换为整数
-                            PLC.DataConvert(ModbusTCP.PlcClient.DataType.Single, ItemValueSng, ModbusTCP.PlcClient.DataType.Int32, ItemValueInt32)
+                            PLC.DataConvert(ModbusTCP.PlcClient.DataType.REAL32, ItemValueSng, ModbusTCP.PlcClient.DataType.DINT32, ItemValueInt32)
                             '-----
                             DintToInt2(ItemValueInt32, MyPlc(MyPlcIndex).PDW(MyAddIndex), MyPlc(MyPlcIndex).PDW(MyAddIndex + 1))
                     End Select
@@ -912,5 +912,36 @@ aaa:
         Return False
 
     End Function
+
+    Public Enum StationErr
+        空闲 = 0
+    End Enum
+
+    Public Enum eReadWrite
+        [ReadOnly] = 0
+    End Enum
+
+    Public Enum OPCQuality
+        OPC_QUALITY_GOOD = 192
+    End Enum
+
+    Public Class TagField
+        '数据类型,与 TAGDATA.DataType 同序
+        Public Enum eDataType
+            VT_I2 = 0
+            VT_UI2 = 1
+            VT_I4 = 2
+            VT_UR4 = 3
+        End Enum
+    End Class
+
+    '通讯线程入口
+    Public Sub InvokePlcComm(ByVal PlcNum As Object)
+        PlcComm(PlcNum)
+    End Sub
+
+    Public Sub InvokeDtuComm(ByVal DtuNum As Object)
+        DtuComm(DtuNum)
+    End Sub
 
 End Module

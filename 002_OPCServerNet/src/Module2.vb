@@ -13,8 +13,8 @@ Module Module2
     Declare Function AddLocalServiceKeysToRegistry Lib "OLEPCS" Alias "_AddLocalServiceKeysToRegistry@4" (ByRef Name As Byte) As Integer
     Declare Function UnregisterServer Lib "OLEPCS" Alias "_UnregisterServer@8" (ByRef CLSID_Svr As Byte, ByRef Name As Byte) As Integer
 
-    Declare Function CreateTag Lib "OLEPCS" Alias "_CreateTag@28" (ByRef Name As Byte, ByVal Value As Object, ByVal InitialQuality As Short, ByVal IsWritable As Integer) As Integer
-    Declare Function UpdateTag Lib "OLEPCS" Alias "_UpdateTag@24" (ByVal TagHandle As Integer, ByVal Value As Object, ByVal Quality As Short) As Integer
+    Declare Function CreateTag Lib "OLEPCS" Alias "_CreateTag@28" (ByRef Name As Byte, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.Struct)> ByVal Value As Object, ByVal InitialQuality As Short, ByVal IsWritable As Integer) As Integer
+    Declare Function UpdateTag Lib "OLEPCS" Alias "_UpdateTag@24" (ByVal TagHandle As Integer, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.Struct)> ByVal Value As Object, ByVal Quality As Short) As Integer
     Declare Function UpdateTagWithTimeStamp Lib "OLEPCS" Alias "_UpdateTagWithTimeStamp@32" (ByVal TagHandle As Integer, ByVal Value As Object, ByVal Quality As Short, _
                                                                                                 ByVal Timestamp As Double) As Integer
     Declare Function UpdateTagByName Lib "OLEPCS" Alias "_UpdateTagByName@24" (ByRef Name As Byte, ByVal Value As Object, ByVal Quality As Short) As Integer

@@ -63,7 +63,7 @@ Partial Public Class frmMain
         Me.Close()
     End Sub
 
-    Private Sub frmMain_Load(sender As System.Object, e As System.EventArgs)
+    Private Sub frmMain_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         Dim i As Boolean, j As Short
         Dim CurrProc() As Process
 
@@ -173,7 +173,7 @@ Partial Public Class frmMain
         Me.Timer1.Enabled = True
     End Sub
 
-    Private Sub frmMain_FormClosing(sender As System.Object, e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub frmMain_FormClosing(sender As System.Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim i As Integer, j As MsgBoxResult
 
         ' FrmClsCmd 0 means the close came from the window itself, so the form is hidden to the
@@ -201,7 +201,7 @@ Partial Public Class frmMain
         SysReg = False
     End Sub
 
-    Private Sub frmMain_FormClosed(sender As System.Object, e As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub frmMain_FormClosed(sender As System.Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         NotifyIcon1.Visible = False
         End
     End Sub
