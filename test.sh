@@ -9,4 +9,5 @@ trap 'kill $DEVICE $DTU' EXIT
 for port in 15502 15503; do
   timeout 20 bash -c "until (echo > /dev/tcp/127.0.0.1/$port) 2>/dev/null; do sleep 0.2; done"
 done
-MONO_IOMAP=all xvfb-run -a mono ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe tests/bin/Debug/net48/Tests.dll -noappdomain
+cd tests/bin/Debug/net48
+MONO_IOMAP=all xvfb-run -a mono xunit.console.exe Tests.dll -noappdomain -parallel none

@@ -125,16 +125,15 @@ Public Class ModbusTcpTests
                                                Results.Add(PLC.DataConvert(PlcClient.DataType.INT16, 1S, PlcClient.DataType.INT16, Nothing))
                                            End Sub)
         Calls.Start()
-        Dim Box As Form = WaitForForm(StringLookup.StringTable.GetString(320))
+        ServerFixture.WaitFor(Function() CheckMessage(Nothing, StringLookup.StringTable.GetString(320)) = 1)
         ' While the box is open, the other calls are refused without a second box.
         Assert.Equal(-99S, PLC.CmdWrite(Handle, PlcClient.PlcMemory.HR, PlcClient.DataType.INT16, 0, 1, {1S}))
         Assert.Equal(-99S, PLC.RegWrite(Handle, PlcClient.PlcMemory.HR, PlcClient.DataType.INT16, 0, 1S))
         Assert.Equal(-99S, PLC.Bit_Set(Handle, PlcClient.PlcMemory.HR, 0, 0))
         Assert.Equal(-99S, PLC.DeLink(Handle))
         Assert.Equal(1, CheckMessage(Nothing, StringLookup.StringTable.GetString(320)))
-        CloseForm(Box)
-        Calls.Join(5000)
-        CloseForm(WaitForForm(StringLookup.StringTable.GetString(320)))
+        ServerFixture.CloseBox(StringLookup.StringTable.GetString(320))
+        ServerFixture.CloseBox(StringLookup.StringTable.GetString(320))
         Assert.True(Calls.Join(5000))
         Assert.Equal({-99S, -99S}, Results.ToArray())
         ES_ExchangeCount = 0
@@ -154,18 +153,4 @@ Public Class ModbusTcpTests
         Assert.Equal(0S, DTU.DeLink(Handle))
     End Sub
 
-    ''' <summary>Waits up to 5 s for an open window with this caption.</summary>
-    Public Shared Function WaitForForm(Caption As String) As Form
-        For i As Integer = 1 To 100
-            For Each Form As Form In New ArrayList(Application.OpenForms)
-                If Form.Text = Caption AndAlso Form.Visible Then Return Form
-            Next
-            Threading.Thread.Sleep(50)
-        Next
-        Throw New TimeoutException(Caption)
-    End Function
-
-    Public Shared Sub CloseForm(Form As Form)
-        Form.Invoke(Sub() Form.Close())
-    End Sub
 End Class
