@@ -125,7 +125,7 @@ Public Class ModbusTcpTests
                                                Results.Add(PLC.DataConvert(PlcClient.DataType.INT16, 1S, PlcClient.DataType.INT16, Nothing))
                                            End Sub)
         Calls.Start()
-        ServerFixture.WaitFor(Function() CheckMessage(Nothing, StringLookup.StringTable.GetString(320)) = 1)
+        ServerFixture.WaitFor(Function() ServerFixture.Boxes(StringLookup.StringTable.GetString(320)) = 1)
         ' While the box is open, the other calls are refused without a second box.
         Assert.Equal(-99S, PLC.CmdWrite(Handle, PlcClient.PlcMemory.HR, PlcClient.DataType.INT16, 0, 1, {1S}))
         Assert.Equal(-99S, PLC.RegWrite(Handle, PlcClient.PlcMemory.HR, PlcClient.DataType.INT16, 0, 1S))
@@ -143,7 +143,7 @@ Public Class ModbusTcpTests
     Public Sub DtuStation()
         Dim DTU As New TransRtu.PlcClient
         Dim Data() As Object = Nothing
-        Assert.Equal(0S, DTU.EntLink("127.0.0.1", 0, "127.0.0.1", DtuPort, "FF-FF-FF-FF", Handle))
+        Assert.Equal(0S, DTU.EntLink("127.0.0.1", 0, "127.0.0.2", DtuPort, "FF-FF-FF-FF", Handle))
         Assert.Equal(0S, DTU.CmdWrite(Handle, 3, TransRtu.PlcClient.PlcMemory.Register, TransRtu.PlcClient.DataType.UInteger, 100, 2, {-5S, -25536S}))
         Assert.Equal(0S, DTU.CmdRead(Handle, 3, TransRtu.PlcClient.PlcMemory.Register, TransRtu.PlcClient.DataType.UInteger, 100, 2, Data))
         Assert.Equal({-5S, -25536S}, Data)

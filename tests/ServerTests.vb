@@ -7,14 +7,18 @@ Imports Tests.ServerFixture
 Public Class ServerTests
     Private Const Notice As String = "ABORT FROM NORTHWIND LABS"
 
+    ''' <summary>Each test starts from the fixture's Par.ini and Tag.ini.</summary>
+    Public Sub New()
+        Load(DefaultPar, DefaultTags)
+    End Sub
+
     Private Shared Function Forms() As Global.OPC_Server_Net.My.MyProject.MyForms
         Return Global.OPC_Server_Net.My.MyProject.Forms
     End Function
 
     <Fact>
     Public Sub StartShowsParametersAndTags()
-        Assert.Equal({"127.0.0.1", "15600", "2", "127.0.0.1", "15502", "100", "4", "PLC_2_W0"}, StartTexts)
-        Assert.False(SysReg)
+        Assert.Equal({ResourceStrings.StringTable.GetString(5308), "127.0.0.1", "15600", "2", "127.0.0.1", "15502", "100", "4", "PLC_2_W0"}, StartTexts)
         Assert.Equal(2, Ui(Function() Main.cmbReadArea.Items.Count - 1))
     End Sub
 

@@ -12,16 +12,7 @@ Public Class ServerFixture
 
     Public Sub New()
         If Main IsNot Nothing Then Return
-        IO.File.WriteAllText(IO.Path.Combine(Application.StartupPath, "Par.ini"),
-            "Para" & vbTab & "127.0.0.1" & vbTab & "0" & vbTab & "0" & vbTab & "1" & vbTab & "127.0.0.1" & vbTab & "15600" & vbCrLf &
-            "Plc0" & vbTab & "0" & vbTab & "127.0.0.1" & vbTab & "15502" & vbTab & "1" & vbTab & "1" & vbTab & "0" & vbTab & "1" & vbTab & "100" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbCrLf &
-            "Plc1" & vbTab & "1" & vbTab & "127.0.0.2" & vbTab & "15503" & vbTab & "3" & vbTab & "1" & vbTab & "0" & vbTab & "1" & vbTab & "100" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbTab & "0" & vbCrLf)
-        IO.File.WriteAllText(IO.Path.Combine(Application.StartupPath, "Tag.ini"),
-            "MaxItemIndex:" & vbTab & "3" & vbTab & "'" & vbCrLf &
-            "1" & vbTab & "PLC_1_W0" & vbTab & "0" & vbTab & "0" & vbTab & "1" & vbTab & "0" & vbCrLf &
-            "2" & vbTab & "PLC_1_F2" & vbTab & "0" & vbTab & "2" & vbTab & "3" & vbTab & "0" & vbCrLf &
-            "3" & vbTab & "PLC_1_SET" & vbTab & "0" & vbTab & "0" & vbTab & "1" & vbTab & "1" & vbCrLf &
-            "4" & vbTab & "PLC_2_W0" & vbTab & "1" & vbTab & "0" & vbTab & "1" & vbTab & "0" & vbCrLf)
+        Load(DefaultPar, DefaultTags)
         Dim UiThread As New Thread(Sub()
                                        Main = Global.OPC_Server_Net.My.MyProject.Forms.frmMain
                                        Application.Run(Main)
@@ -31,8 +22,35 @@ Public Class ServerFixture
         UiThread.Start()
         ' timLoad's last step when the toolkit refuses.
         WaitFor(Function() Module1.StrStatus = ResourceStrings.StringTable.GetString(5308))
-        StartTexts = Ui(Function() {Main.txtLocalIP.Text, Main.txtServerPort.Text, Main.cmbMaxPlcIndex.Text, Main.txtRemoteIP.Text,
+        StartTexts = Ui(Function() {Module1.StrStatus, Main.txtLocalIP.Text, Main.txtServerPort.Text, Main.cmbMaxPlcIndex.Text, Main.txtRemoteIP.Text,
                                     Main.txtRemotePort.Text, Main.txtWriteAdd.Text, CStr(Main.grdData.Rows.Count), CStr(Main.grdData.Rows(3).Cells(1).Value)})
+    End Sub
+
+    Public Shared ReadOnly DefaultPar() As String = {
+        "Para|127.0.0.1|0|0|1|127.0.0.1|15600",
+        "Plc0|0|127.0.0.1|15502|1|1|0|1|100|0|0|0|0",
+        "Plc1|1|127.0.0.2|15503|3|1|0|1|100|0|0|0|0"}
+    Public Shared ReadOnly DefaultTags() As String = {
+        "MaxItemIndex:|3|'",
+        "1|PLC_1_W0|0|0|1|0",
+        "2|PLC_1_F2|0|2|3|0",
+        "3|PLC_1_SET|0|0|1|1",
+        "4|PLC_2_W0|1|0|1|0"}
+
+    ''' <summary>
+    ''' Writes Par.ini and Tag.ini beside the program (fields split by |) and, once the window is up,
+    ''' loads them as timLoad_Tick does.
+    ''' </summary>
+    Public Shared Sub Load(Par() As String, Tags() As String)
+        IO.File.WriteAllText(IO.Path.Combine(Application.StartupPath, "Par.ini"), String.Join(vbCrLf, Par).Replace("|", vbTab) & vbCrLf)
+        IO.File.WriteAllText(IO.Path.Combine(Application.StartupPath, "Tag.ini"), String.Join(vbCrLf, Tags).Replace("|", vbTab) & vbCrLf)
+        If Main Is Nothing Then Return
+        Ui(Sub()
+               Main.Para_Load()
+               Main.Para_Disp()
+               Main.Config_Load()
+               Main.Fill_GrdData()
+           End Sub)
     End Sub
 
     ''' <summary>Forms closed from ShowDialog stay undisposed; Mono's finalizer can't dispose them at exit.</summary>
@@ -67,6 +85,14 @@ Public Class ServerFixture
             Thread.Sleep(50)
         Loop
     End Sub
+
+    Public Shared Function Boxes(Caption As String) As Integer
+        Dim Count As Integer
+        For Each f As Form In New ArrayList(Application.OpenForms)
+            If f.Text = Caption AndAlso f.Visible Then Count += 1
+        Next
+        Return Count
+    End Function
 
     ''' <summary>Waits for a window with this caption, other than the given form type, and closes it with Answer.</summary>
     Public Shared Function CloseBox(Caption As String, Optional Answer As DialogResult = DialogResult.OK, Optional Except As Type = Nothing) As Form

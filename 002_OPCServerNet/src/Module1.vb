@@ -650,7 +650,7 @@ aaa:
         ' (4660) and ShtL &H5678 (22136). -1 gives FFFF for both halves, stored as -1 each.
         Dim strTemp, strH, strL As String
 
-        strTemp = "&H" & Hex(Dint)
+        strTemp = "&H0000000" & Hex(Dint)
         strTemp = Mid(strTemp, Len(strTemp) - 7, 8)
         strH = Mid(strTemp, 1, 4)
         strL = Mid(strTemp, 5, 4)
@@ -667,8 +667,8 @@ aaa:
         ' one value.
         Dim strH, strL, strTemp1, strTemp2, strTemp As String
 
-        strTemp1 = "&H" & Hex(ShtH)
-        strTemp2 = "&H" & Hex(ShtL)
+        strTemp1 = "&H000" & Hex(ShtH)
+        strTemp2 = "&H000" & Hex(ShtL)
 
         strH = Mid(strTemp1, Len(strTemp1) - 3, 4)
         strL = Mid(strTemp2, Len(strTemp2) - 3, 4)
@@ -738,13 +738,13 @@ aaa:
                             FlagUpTag = True
                         End If
                     Case 2 'Dint
-                        ItemValueInt32 = Int2ToDint(MyPlc(MyPlcIndex).PDW(MyTag(MyTagIndex).AddIndex + 1), MyPlc(MyPlcIndex).PDW(MyTag(MyTagIndex).AddIndex))
+                        ItemValueInt32 = Int2ToDint(MyPlc(MyPlcIndex).PDW(MyTag(MyTagIndex).AddIndex), MyPlc(MyPlcIndex).PDW(MyTag(MyTagIndex).AddIndex + 1))
                         If MyTag(MyTagIndex).Value <> ItemValueInt32 Then '判断数据是否变化,再更新
                             MyTag(MyTagIndex).Value = ItemValueInt32
                             FlagUpTag = True
                         End If
                     Case 3 'float
-                        ItemValueInt32 = Int2ToDint(MyPlc(MyPlcIndex).PDW(MyTag(MyTagIndex).AddIndex + 1), MyPlc(MyPlcIndex).PDW(MyTag(MyTagIndex).AddIndex))
+                        ItemValueInt32 = Int2ToDint(MyPlc(MyPlcIndex).PDW(MyTag(MyTagIndex).AddIndex), MyPlc(MyPlcIndex).PDW(MyTag(MyTagIndex).AddIndex + 1))
                         '转化为single
                         lReturn = PLC.DataConvert(ModbusTCP.PlcClient.DataType.DINT32, ItemValueInt32, ModbusTCP.PlcClient.DataType.REAL32, ItemValueSng)
                         If lReturn < 0 Then

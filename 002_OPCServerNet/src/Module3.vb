@@ -16,7 +16,6 @@ Module Module3
             SerListen = New Socket(System.Net.Sockets.AddressFamily.InterNetwork, System.Net.Sockets.SocketType.Stream, System.Net.Sockets.ProtocolType.Tcp)
             SerListen.Bind(ipe)
             SerListen.Listen(10)
-            SerListen.SetSocketOption(SocketOptionLevel.Tcp, SocketOptionName.AcceptConnection, 1)
             SerThread = New Thread(AddressOf Listen)
             SerThread.Start()
 
@@ -77,6 +76,7 @@ Module Module3
         Catch ex As Exception
             Console.WriteLine("Thread error: " & ex.Message)
         End Try
+        Client.Close()
     End Sub
     Private Function CalReData(ByVal rec As String) As String
         Dim myname As String = ""
@@ -87,7 +87,7 @@ Module Module3
         If UBound(Name) < 1 Then
             Return "NULL"
         End If
-        If UCase(Trim(Name(0))) = "All" And Trim(Name(1)) = "READ" Then 'request mTag list
+        If UCase(Trim(Name(0))) = "ALL" And Trim(Name(1)) = "READ" Then 'request mTag list
             For i = 0 To MaxGrdIndex + 1
                 If Not myname = "" Then myname = myname & ";"
                 myname = myname & MyTag(i).Name

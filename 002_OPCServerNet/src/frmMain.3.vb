@@ -47,6 +47,7 @@ Partial Public Class frmMain
             ' The packet length is reset to the protocol maximum on every start because a short
             ' station overwrites it with its total word count below.
             MyPlc(i).CommError = StationErr.空闲
+            MyPlc(i).PlcLink = False
             If MyPlc(i).Protolcol = 0 Then
                 MyPlc(i).CommRdLen = 96
                 MyPlc(i).CommWtLen = 96
@@ -193,6 +194,7 @@ Partial Public Class frmMain
         For i As Short = 0 To MaxPlcIndex
             MyPlc(i).CommError = StationErr.空闲
             MyPlc(i).PlcLink = False
+            PLC.DeLink(MyPlc(i).Handle)
         Next
         RequestDisconnect()
         Thread.Sleep(200)

@@ -43,13 +43,23 @@ Public Module ConnectionState
         Return ES_Exchange <> 0 And (ES_Exchange_Time <= 0 Or ES_ExchangeCount < ES_Exchange_Time)
     End Function
 
-    ''' <summary>How many windows with this caption are open.</summary>
+    Private ReadOnly Claimed As New Dictionary(Of String, Date)
+
+    ''' <summary>
+    ''' How many windows with this caption are open. A 0 answer lets the caller open one, so until
+    ''' it shows (2 s at most) the other callers hear 1: one box at a time, whatever the thread.
+    ''' </summary>
     Public Function CheckMessage(Owner As Object, Caption As String) As Integer
-        Dim Count As Integer
-        For Each Form As Windows.Forms.Form In New ArrayList(Windows.Forms.Application.OpenForms)
-            If Form.Text = Caption Then Count += 1
-        Next
-        Return Count
+        SyncLock Claimed
+            Dim Count As Integer
+            For Each Form As Windows.Forms.Form In New ArrayList(Windows.Forms.Application.OpenForms)
+                If Form.Text = Caption Then Count += 1
+            Next
+            If Count > 0 Then Claimed.Remove(Caption) : Return Count
+            If Claimed.ContainsKey(Caption) AndAlso Now < Claimed(Caption).AddSeconds(2) Then Return 1
+            Claimed(Caption) = Now
+            Return 0
+        End SyncLock
     End Function
 
     Public Function PPBit_Test(Handle As IntPtr, Memory As Integer, Address As UShort, Bit As UShort, ByRef State As Boolean) As Short
