@@ -13,7 +13,7 @@ Public Class CommTests
     Private Const TrialBox As String = "320"
 
     ''' <summary>Reads or writes a device's holding registers directly, outside the program.</summary>
-    Private Shared Function Device(Dtu As Boolean, Address As UShort, Count As UShort, Optional Words() As Object = Nothing) As Object()
+    Friend Shared Function Device(Dtu As Boolean, Address As UShort, Count As UShort, Optional Words() As Object = Nothing) As Object()
         Dim Handle As IntPtr, Data() As Object = Nothing
         Assert.Equal(0S, PPStartCommunication("127.0.0.1", 0, If(Dtu, "127.0.0.2", "127.0.0.1"), If(Dtu, 15503US, 15502US), Handle, 1000))
         If Dtu Then RTU_Station(InvIS_Tab(Handle)) = 3
@@ -27,7 +27,7 @@ Public Class CommTests
     ''' the tags, runs the start-up steps that follow the toolkit's check in timLoad_Tick, restores
     ''' the window from the tray and, without AutoRun, presses Start.
     ''' </summary>
-    Private Shared Sub StartCommunication(Optional ServerPort As Integer = 15600, Optional Station2 As String = Nothing, Optional Auto As Boolean = False)
+    Friend Shared Sub StartCommunication(Optional ServerPort As Integer = 15600, Optional Station2 As String = Nothing, Optional Auto As Boolean = False)
         Load({String.Join("|", "Para", "127.0.0.1", "0", If(Auto, "1", "0"), If(Station2 Is Nothing, "1", "2"), "127.0.0.1", ServerPort),
               "Plc0|0|127.0.0.1|15502|1|1|0|1|100|0|0|0|0",
               "Plc1|1|127.0.0.2|15503|3|1|0|1|100|0|0|0|0",
@@ -60,7 +60,7 @@ Public Class CommTests
     End Sub
 
     ''' <summary>Presses Stop and answers Yes, closing the trial's boxes as a user would.</summary>
-    Private Shared Sub StopCommunication()
+    Friend Shared Sub StopCommunication()
         Dim Question As String = ResourceStrings.StringTable.GetString(5442)
         Do While SysRun
             If Boxes(TrialBox) > 0 Then CloseBox(TrialBox)
@@ -173,14 +173,17 @@ Public Class CommTests
 
     <Fact>
     Public Sub UnlicensedRunStops()
+        Dim RunSaveTime As Reflection.FieldInfo = GetType(frmMain).GetField("RunSaveTime", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         StartCommunication()
         Try
             Assert.False(LicenPass)
-            GetType(frmMain).GetField("RunSaveTime", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Main, 23995UL)
+            RunSaveTime.SetValue(Main, 23995UL)
             WaitFor(Function() LastStatus = -99 And Not SysRun)
             Assert.Equal(0, MyTag(0).Handle)
         Finally
             StopCommunication()
+            ' The next run starts as a new process would.
+            RunSaveTime.SetValue(Main, 0UL)
         End Try
     End Sub
 End Class

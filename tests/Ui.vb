@@ -62,6 +62,7 @@ Public Class ServerFixture
                    .frmTagEdit = Nothing
                    .frmLicence = Nothing
                End With
+               Global.Net_Client.My.MyProject.Forms.Form1 = Nothing
            End Sub)
     End Sub
 

@@ -14,6 +14,7 @@ Module Module3
             DataServer = 0
             Dim ipe As IPEndPoint = New IPEndPoint(System.Net.IPAddress.Parse(IP), Port)
             SerListen = New Socket(System.Net.Sockets.AddressFamily.InterNetwork, System.Net.Sockets.SocketType.Stream, System.Net.Sockets.ProtocolType.Tcp)
+            SerListen.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
             SerListen.Bind(ipe)
             SerListen.Listen(10)
             SerThread = New Thread(AddressOf Listen)
