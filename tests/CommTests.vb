@@ -42,7 +42,6 @@ Public Class CommTests
         Device(True, 0, 2, {300S, 0S})
         Device(True, 100, 2, {9S, 0S})
         Session.ConnectionState.ES_ExchangeCount = 0
-        IniWtVal = False
         LastStatus = 0
         Ui(Sub()
                For Each StartStep As String In {"RegServer", "IniServer"}
@@ -112,6 +111,23 @@ Public Class CommTests
             StopCommunication()
         End Try
         Assert.Equal(0, MyTag(0).Handle)
+    End Sub
+
+    <Fact>
+    Public Sub RestartSeedsFromDevices()
+        StartCommunication()
+        Try
+            WaitFor(Function() IniWtVal AndAlso MyTag(4).Value = 7US AndAlso MyTag(8).Value = 9US)
+            StopCommunication()
+            Device(False, 100, 1, {1111S})
+            Device(True, 100, 1, {2222S})
+            Ui(Sub() Main.butRunOpera.PerformClick())
+            WaitFor(Function() IniWtVal AndAlso MyTag(4).Value = 1111US AndAlso MyTag(8).Value = 2222US)
+            Threading.Thread.Sleep(500)
+            Assert.Equal({1111S, 2222S}, {Device(False, 100, 1)(0), Device(True, 100, 1)(0)})
+        Finally
+            StopCommunication()
+        End Try
     End Sub
 
     <Fact>

@@ -43,6 +43,7 @@ Partial Public Class frmMain
         '单次读写字数=通讯最大字数 
         '包个数=字数/单次读写字数
         '列包的长度=单次读写字数*包个数+尾数
+        IniWtVal = False   ' The new tags are seeded from the devices' write areas again.
         For i = 0 To MaxPlcIndex
             ' The packet length is reset to the protocol maximum on every start because a short
             ' station overwrites it with its total word count below.
