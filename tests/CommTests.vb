@@ -99,18 +99,19 @@ Public Class CommTests
             Assert.Equal({"2", ResourceStrings.StringTable.GetString(5378) & "9", "65534", "2.5"},
                          Ui(Function() {Main.tolPLC.Text, Main.tolTotalNum.Text, CStr(Main.grdData.Rows(1).Cells(5).Value), CStr(Main.grdData.Rows(3).Cells(5).Value)}))
             Assert.True(IsNumeric(Ui(Function() Main.labPeriod.Text)))
-            ' The library's trial: polling ends with its -99, one box, -199 for the first station.
-            WaitFor(Function() Boxes(TrialBox) > 0)
+            ' The library's trial: polling ends with its -99, one box, -199 for the first station;
+            ' Stop goes through while the box stands.
+            WaitFor(Function() Boxes(TrialBox) > 0 AndAlso MyPlc(0).CommError = -199)
             Threading.Thread.Sleep(1000)
             Assert.Equal(1, Boxes(TrialBox))
-            Do Until MyPlc(0).CommError = -199
-                If Boxes(TrialBox) > 0 Then CloseBox(TrialBox)
-                Threading.Thread.Sleep(50)
-            Loop
+            UiAsync(Sub() Main.butRunOpera.PerformClick())
+            CloseBox(ResourceStrings.StringTable.GetString(5442), DialogResult.Yes)
+            WaitFor(Function() Not SysRun AndAlso MyTag(0).Handle = 0)
+            Assert.Equal(1, Boxes(TrialBox))
+            CloseBox(TrialBox)
         Finally
             StopCommunication()
         End Try
-        Assert.Equal(0, MyTag(0).Handle)
     End Sub
 
     <Fact>

@@ -133,7 +133,6 @@ Public Class ModbusTcpTests
         Assert.Equal(-99S, PLC.DeLink(Handle))
         Assert.Equal(1, CheckMessage(Nothing, StringLookup.StringTable.GetString(320)))
         ServerFixture.CloseBox(StringLookup.StringTable.GetString(320))
-        ServerFixture.CloseBox(StringLookup.StringTable.GetString(320))
         Assert.True(Calls.Join(5000))
         Assert.Equal({-99S, -99S}, Results.ToArray())
         ES_ExchangeCount = 0
