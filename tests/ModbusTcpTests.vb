@@ -32,6 +32,8 @@ Public Class ModbusTcpTests
         ' A broadcast address is never pinged (no packet leaves), so the device counts as unreachable.
         Assert.Equal(-83S, PLC.EntLink("127.0.0.1", 0, "255.255.255.255", DevicePort, "", Handle))
         Assert.Equal(-5S, PLC.EntLink("127.0.0.1", 0, "127.0.0.1", 1, "", Handle))
+        ' A PC address that is not this machine's can't be bound.
+        Assert.Equal(-5S, PLC.EntLink("10.11.12.13", 0, "127.0.0.1", DevicePort, "", Handle))
     End Sub
 
     <Fact>

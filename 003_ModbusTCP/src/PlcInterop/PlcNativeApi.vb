@@ -27,12 +27,13 @@ Public Module PlcNativeApi
 
     Public Function PPStartCommunication(pcIP As String, pcPort As UShort, plcIP As String, plcPort As UShort, ByRef Handle As IntPtr, WaitTime As UShort) As Short
         ' The local end takes pcIP; its port is left to the system, so stations share one address.
-        Dim Client As New TcpClient(New IPEndPoint(IPAddress.Parse(pcIP), 0))
+        Dim Client As TcpClient = Nothing
         Handle = IntPtr.Zero
         Try
+            Client = New TcpClient(New IPEndPoint(IPAddress.Parse(pcIP), 0))
             If Not Client.ConnectAsync(plcIP, plcPort).Wait(WaitTime) Then Throw New TimeoutException()
         Catch ex As Exception
-            Client.Close()
+            Client?.Close()
             Return -5
         End Try
         Client.NoDelay = True
