@@ -22,20 +22,23 @@ Public Class CommTests
         Return Data
     End Function
 
+    Private Shared ReadOnly CommTags() As String = {
+        "MaxItemIndex:|8|'",
+        "1|Bit|0|0|0|0", "2|Word|0|1|1|0", "3|DWord|0|2|2|0", "4|Float|0|4|3|0",
+        "5|SetWord|0|0|1|1", "6|SetDWord|0|2|2|1", "7|SetFloat|0|4|3|1",
+        "8|DtuWord|1|0|1|0", "9|DtuSet|1|0|1|1"}
+
     ''' <summary>
     ''' Loads Par.ini (station 0 Modbus TCP, station 1 a DTU's station 3, and Station2 if given) and
-    ''' the tags, runs the start-up steps that follow the toolkit's check in timLoad_Tick, restores
-    ''' the window from the tray and, without AutoRun, presses Start.
+    ''' the tags (CommTags unless given), runs the start-up steps that follow the toolkit's check in
+    ''' timLoad_Tick, restores the window from the tray and, without AutoRun, presses Start.
     ''' </summary>
-    Friend Shared Sub StartCommunication(Optional ServerPort As Integer = 15600, Optional Station2 As String = Nothing, Optional Auto As Boolean = False)
+    Friend Shared Sub StartCommunication(Optional ServerPort As Integer = 15600, Optional Station2 As String = Nothing, Optional Auto As Boolean = False, Optional Tags() As String = Nothing)
         Load({String.Join("|", "Para", "127.0.0.1", "0", If(Auto, "1", "0"), If(Station2 Is Nothing, "1", "2"), "127.0.0.1", ServerPort),
               "Plc0|0|127.0.0.1|15502|1|1|0|1|100|0|0|0|0",
               "Plc1|1|127.0.0.2|15503|3|1|0|1|100|0|0|0|0",
               "Plc2|0|" & Station2 & "|15599|1|1|0|1|100|0|0|0|0"},
-             {"MaxItemIndex:|8|'",
-              "1|Bit|0|0|0|0", "2|Word|0|1|1|0", "3|DWord|0|2|2|0", "4|Float|0|4|3|0",
-              "5|SetWord|0|0|1|1", "6|SetDWord|0|2|2|1", "7|SetFloat|0|4|3|1",
-              "8|DtuWord|1|0|1|0", "9|DtuSet|1|0|1|1"})
+             If(Tags, CommTags))
         ' 1, 65534, 100000, 2.5 to read; 7, 123456, -1.25 to seed the writable tags.
         Device(False, 0, 6, {1S, -2S, 1S, -31072S, &H4020S, 0S})
         Device(False, 100, 6, {7S, 0S, 1S, -7616S, -16480S, 0S})
@@ -82,7 +85,7 @@ Public Class CommTests
     Public Sub PollStationsIntoTags()
         StartCommunication()
         Try
-            WaitFor(Function() IniWtVal AndAlso MyTag(3).Value = 2.5F AndAlso MyTag(7).Value = 300US)
+            WaitFor(Function() MyPlc(0).IniWtVal AndAlso MyPlc(1).IniWtVal AndAlso MyTag(3).Value = 2.5F AndAlso MyTag(7).Value = 300US)
             Assert.Equal({1S, 65534US, 100000, 2.5F, 7US, 123456, -1.25F, 300US, 9US},
                          New Object() {MyTag(0).Value, MyTag(1).Value, MyTag(2).Value, MyTag(3).Value, MyTag(4).Value, MyTag(5).Value, MyTag(6).Value, MyTag(7).Value, MyTag(8).Value})
             ' A value set in frmTagEdit reaches the device.
@@ -118,15 +121,56 @@ Public Class CommTests
     Public Sub RestartSeedsFromDevices()
         StartCommunication()
         Try
-            WaitFor(Function() IniWtVal AndAlso MyTag(4).Value = 7US AndAlso MyTag(8).Value = 9US)
+            WaitFor(Function() MyPlc(0).IniWtVal AndAlso MyPlc(1).IniWtVal AndAlso MyTag(4).Value = 7US AndAlso MyTag(8).Value = 9US)
             StopCommunication()
             Device(False, 100, 1, {1111S})
             Device(True, 100, 1, {2222S})
             Ui(Sub() Main.butRunOpera.PerformClick())
-            WaitFor(Function() IniWtVal AndAlso MyTag(4).Value = 1111US AndAlso MyTag(8).Value = 2222US)
+            WaitFor(Function() MyPlc(0).IniWtVal AndAlso MyPlc(1).IniWtVal AndAlso MyTag(4).Value = 1111US AndAlso MyTag(8).Value = 2222US)
             Threading.Thread.Sleep(500)
             Assert.Equal({1111S, 2222S}, {Device(False, 100, 1)(0), Device(True, 100, 1)(0)})
         Finally
+            StopCommunication()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Only the DTU has points, and its 60 words of each area fill two packets exactly: both packets
+    ''' are read, and the write area is seeded from the device.
+    ''' </summary>
+    <Fact>
+    Public Sub LaterStationWithWholePackets()
+        Device(True, 58, 1, {4242S})
+        Device(True, 158, 1, {777S})
+        StartCommunication(Tags:={"1|DtuFar|1|58|1|0", "2|DtuFarSet|1|58|1|1"})
+        Try
+            WaitFor(Function() MyPlc(1).IniWtVal AndAlso MyTag(0).Value = 4242US AndAlso MyTag(1).Value = 777US)
+            Threading.Thread.Sleep(500)
+            Assert.Equal(777S, Device(True, 158, 1)(0))
+        Finally
+            StopCommunication()
+        End Try
+    End Sub
+
+    ''' <summary>A station that links after the others have seeded seeds its own write area.</summary>
+    <Fact>
+    Public Sub LateStationSeedsItsWriteArea()
+        Device(False, 150, 1, {5555S})
+        StartCommunication(Station2:="127.0.0.3", Tags:=CommTags.Concat({"10|LateSet|2|50|1|1"}).ToArray())
+        ' Station 3 is reached through a relay to the Modbus TCP device, opened only now.
+        Dim Relay As New Net.Sockets.TcpListener(Net.IPAddress.Parse("127.0.0.3"), 15599)
+        Try
+            WaitFor(Function() MyPlc(0).IniWtVal AndAlso MyPlc(1).IniWtVal AndAlso MyPlc(2).CommError = -305)
+            Relay.Start()
+            Using Near As Net.Sockets.TcpClient = Relay.AcceptTcpClient(), Far As New Net.Sockets.TcpClient("127.0.0.1", 15502)
+                Near.GetStream().CopyToAsync(Far.GetStream())
+                Far.GetStream().CopyToAsync(Near.GetStream())
+                WaitFor(Function() MyPlc(2).IniWtVal AndAlso MyTag(9).Value = 5555US)
+                Threading.Thread.Sleep(500)
+                Assert.Equal(5555S, Device(False, 150, 1)(0))
+            End Using
+        Finally
+            Relay.Stop()
             StopCommunication()
         End Try
     End Sub
@@ -146,7 +190,7 @@ Public Class CommTests
     Public Sub DataServer()
         StartCommunication(ServerPort:=15601)
         Try
-            WaitFor(Function() IniWtVal AndAlso MyTag(1).Value = 65534US)
+            WaitFor(Function() MyPlc(1).IniWtVal AndAlso MyTag(1).Value = 65534US)
             Using Client As New Net.Sockets.TcpClient("127.0.0.1", 15601)
                 Dim Stream As Net.Sockets.NetworkStream = Client.GetStream()
                 Client.ReceiveTimeout = 1000
@@ -178,10 +222,13 @@ Public Class CommTests
     Public Sub OpcClientWrite()
         StartCommunication()
         Try
-            WaitFor(Function() IniWtVal AndAlso MyTag(6).Value = -1.25F)
+            WaitFor(Function() MyPlc(0).IniWtVal AndAlso MyTag(6).Value = -1.25F)
             Assert.Equal(1, ClientWrite(MyTag(6).Handle, 3.75))
             Assert.Equal(3.75, MyTag(6).Value)
             WaitFor(Function() Device(False, 104, 1)(0).Equals(&H4070S))
+            Assert.Equal(1, ClientWrite(MyTag(5).Handle, 4321))
+            WaitFor(Function() Device(False, 102, 2)(1).Equals(4321S))
+            Assert.Equal(0S, Device(False, 102, 2)(0))
             Assert.Equal(-1, ClientWrite(MyTag(0).Handle, 1))
         Finally
             StopCommunication()

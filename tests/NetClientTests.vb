@@ -11,7 +11,7 @@ Public Class NetClientTests
     ''' <summary>Starts the server's communication and connects the client to it.</summary>
     Private Shared Sub Connect()
         StartCommunication(ServerPort:=15602)
-        WaitFor(Function() IniWtVal AndAlso MyTag(1).Value = 65534US)
+        WaitFor(Function() MyPlc(0).IniWtVal AndAlso MyTag(1).Value = 65534US)
         Ui(Sub()
                Client = Global.Net_Client.My.MyProject.Forms.Form1
                Client.Show()
@@ -86,5 +86,6 @@ Public Class NetClientTests
         Assert.True(Server.Connected)
         Disconnect()
         Assert.False(Server.Connected)
+        Assert.False(Connections.ContainsValue(Server))
     End Sub
 End Class

@@ -86,20 +86,22 @@ Public Class ServerTests
         Ui(Sub()
                Add("2", "20", 0, 0, "")
                Add("2", "30", 1, 1, "")
-               Add("1", "40", 2, 0, "Total")
+               Add("2", "40", 2, 0, "Total")
                Add("1", "44", 3, 1, "")
                Add("0", "50", 1, 0, "")
            End Sub)
-        Assert.Equal(Rows + 6, Ui(Function() Main.grdData.Rows.Count))
-        Assert.Equal({"PLC_1_5016" & "20", "PLC_1_" & "5016" & "131", "PLC_1_Total", "PLC_1_" & "5016" & "144"},
-                     {MyTag(Rows).Name, MyTag(Rows + 3).Name, MyTag(Rows + 4).Name, MyTag(Rows + 5).Name})
-        Assert.Equal({1, 31, 3}, {MyTag(Rows + 3).ReadWrite, MyTag(Rows + 3).AddIndex, MyTag(Rows + 5).DataType})
+        Assert.Equal(Rows + 7, Ui(Function() Main.grdData.Rows.Count))
+        Assert.Equal({"PLC_1_5016" & "20", "PLC_1_" & "5016" & "131", "PLC_1_Total", "PLC_1_Total_1", "PLC_1_" & "5016" & "144"},
+                     {MyTag(Rows).Name, MyTag(Rows + 3).Name, MyTag(Rows + 4).Name, MyTag(Rows + 5).Name, MyTag(Rows + 6).Name})
+        Assert.Equal({1, 31, 42, 3}, {MyTag(Rows + 3).ReadWrite, MyTag(Rows + 3).AddIndex, MyTag(Rows + 5).AddIndex, MyTag(Rows + 6).DataType})
         UiAsync(Sub() Add("1", "60", 1, 0, "温度"))
         CloseBox("添加变量")
         UiAsync(Sub() Add("1", "200", 1, 0, ""))
         CloseBox("添加变量")
+        UiAsync(Sub() Add("2", "199", 1, 0, ""))
+        CloseBox("添加变量")
         Ui(Sub() Forms().frmAddItem.butClose.PerformClick())
-        Assert.Equal(Rows + 6, Ui(Function() Main.grdData.Rows.Count))
+        Assert.Equal(Rows + 7, Ui(Function() Main.grdData.Rows.Count))
         Dim Saved As String = IO.File.ReadAllText(IO.Path.Combine(Application.StartupPath, "Tag.ini"))
         Assert.Contains(Rows + 5 & vbTab & "PLC_1_Total" & vbTab & "0" & vbTab & "40" & vbTab & "2" & vbTab & "0", Saved)
     End Sub
@@ -182,6 +184,11 @@ Public Class ServerTests
         Assert.False(Ui(Function() Main.Visible))
         Ui(Sub() Main.RestoreToolStripMenuItem.PerformClick())
         WaitFor(Function() Ui(Function() Main.Visible AndAlso Not Main.timRestore.Enabled))
+        ' A Windows shutdown or logoff is not held back in the tray.
+        Dim Shutdown As New FormClosingEventArgs(CloseReason.WindowsShutDown, False)
+        Ui(Sub() GetType(Form).GetMethod("OnFormClosing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main, {Shutdown}))
+        Assert.False(Shutdown.Cancel)
+        Assert.True(Ui(Function() Main.Visible))
     End Sub
 
     ''' <summary>Exit ends the program (End), so it runs in a child process: this class's ExitChild.</summary>

@@ -62,6 +62,7 @@ Module Module1
         Dim WriteExByte As UInt16  '2016-4-8
         Dim WriteExWord As UInt16  '2016-4-8
         Dim Station As UInt16     'DTU组网
+        Dim IniWtVal As Boolean   '初始写值标志
     End Structure
     Public MyPlc(7) As PlcConfig
     '定义TAG点结构体
@@ -103,8 +104,8 @@ Module Module1
     'IP地址 端口 自动运行
     Public LocalIP As String, LocalPort As Int32, ServerIP As String, ServerPort As Int32
     Public AutoRun As Int16
-    '全局标志:编辑菜单已出现   初始写值标志
-    Public EditShow As Boolean, IniWtVal As Boolean
+    '全局标志:编辑菜单已出现
+    Public EditShow As Boolean
 
     '常数
     Public Delegate Sub WriteCallback(ByVal Itemhandle As Integer, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.Struct)> ByRef newValue As Object, ByRef DeviceErrInt As Integer)
@@ -294,12 +295,12 @@ Module Module1
                 End If
 
                 '//初次写入变量时,系统无法确定其初始状态,所以需要先添加变量到客户端,然后在连接PLC,此时才开始写初始化值;,
-                If IniWtVal = False And .WriteCount > 0 Then
+                If .IniWtVal = False And .WriteCount > 0 Then
                     For I = 0 To .CommWtNum - 1
                         '添加客户端---------
                         If I = (.CommWtNum - 1) Then
                             If .WriteCount > .CommWtLen Then
-                                MyPlcLength = .WriteCount Mod .CommWtLen
+                                MyPlcLength = .WriteCount - I * .CommWtLen
                             Else
                                 MyPlcLength = .WriteCount
                             End If
@@ -324,7 +325,7 @@ Module Module1
                         ' IniWtTag runs after every block and pushes PDW values into the writable
                         ' tags. It returns False only when a float conversion fails, which keeps
                         ' this seeding step active for the next pass.
-                        IniWtVal = IniWtTag() '出现错误,函数内部调用ErrExit
+                        .IniWtVal = IniWtTag() '出现错误,函数内部调用ErrExit
                     Next I
                 End If
 
@@ -339,7 +340,7 @@ Module Module1
                         '添加客户端---------
                         If I = (.CommRdNum - 1) Then
                             If .ReadCount > .CommRdLen Then
-                                MyPlcLength = .ReadCount Mod .CommRdLen
+                                MyPlcLength = .ReadCount - I * .CommRdLen
                             Else
                                 MyPlcLength = .ReadCount
                             End If
@@ -365,12 +366,12 @@ Module Module1
                 End If
                 If SysReg = False Or SysRun = False Then Exit Do
                 '数据写入
-                If .WriteCount > 0 And IniWtVal = True Then
+                If .WriteCount > 0 And .IniWtVal = True Then
                     For I = 0 To .CommWtNum - 1
                         '添加客户端---------
                         If I = (.CommWtNum - 1) Then
                             If .WriteCount > .CommWtLen Then
-                                MyPlcLength = .WriteCount Mod .CommWtLen
+                                MyPlcLength = .WriteCount - I * .CommWtLen
                             Else
                                 MyPlcLength = .WriteCount
                             End If
@@ -433,7 +434,7 @@ aaa:
                     lReturn = DTU.EntLink(LocalIP, LocalPort, .IpAddress, .NetPort, "FF-FF-FF-FF", .Handle)
                     If lReturn <> 0 Then
                         DTU.DeLink(.Handle)
-                        If .Handle <> 0 Then PLC.DeLink(.Handle)
+                        If .Handle <> 0 Then DTU.DeLink(.Handle)
                         .PlcLink = False
                         .CommError = lReturn - (DtuNum + 1) * 100
                         Thread.Sleep(500)
@@ -455,20 +456,20 @@ aaa:
                             Case 1 '输入/保持寄存器
                                 MyPlcDiaW = TransRtu.PlcClient.PlcMemory.Register
                         End Select
-                        PLC.ReadExchangeByte(.Handle) = (.ReadExByte > 0)
-                        PLC.ReadExchangeWord(.Handle) = (.ReadExWord > 0)
-                        PLC.WriteExchangeByte(.Handle) = (.WriteExByte > 0)
-                        PLC.WriteExchangeWord(.Handle) = (.WriteExWord > 0)
+                        DTU.ReadExchangeByte(.Handle) = (.ReadExByte > 0)
+                        DTU.ReadExchangeWord(.Handle) = (.ReadExWord > 0)
+                        DTU.WriteExchangeByte(.Handle) = (.WriteExByte > 0)
+                        DTU.WriteExchangeWord(.Handle) = (.WriteExWord > 0)
                     End If
                 End If
 
                 '//初次写入变量时,系统无法确定其初始状态,所以需要先添加变量到客户端,然后在连接PLC,此时才开始写初始化值;,
-                If IniWtVal = False And .WriteCount > 0 Then
+                If .IniWtVal = False And .WriteCount > 0 Then
                     For I = 0 To .CommWtNum - 1
                         '添加客户端---------
                         If I = (.CommWtNum - 1) Then
                             If .WriteCount > .CommWtLen Then
-                                MyPlcLength = .WriteCount Mod .CommWtLen
+                                MyPlcLength = .WriteCount - I * .CommWtLen
                             Else
                                 MyPlcLength = .WriteCount
                             End If
@@ -490,7 +491,7 @@ aaa:
                         .PlcLink = True  '表明时连接成功之后的操作
                         .CommError = 0
                         System.Array.Copy(ItemData, 0, MyPlc(DtuNum).PDW, I * .CommWtLen, MyPlcLength)
-                        IniWtVal = IniWtTag() '出现错误,函数内部调用ErrExit
+                        .IniWtVal = IniWtTag() '出现错误,函数内部调用ErrExit
                     Next I
                 End If
 
@@ -502,7 +503,7 @@ aaa:
                         '添加客户端---------
                         If I = (.CommRdNum - 1) Then
                             If .ReadCount > .CommRdLen Then
-                                MyPlcLength = .ReadCount Mod .CommRdLen
+                                MyPlcLength = .ReadCount - I * .CommRdLen
                             Else
                                 MyPlcLength = .ReadCount
                             End If
@@ -529,12 +530,12 @@ aaa:
                 If SysReg = False Or SysRun = False Then Exit Do
 
                 '数据写入
-                If .WriteCount > 0 And IniWtVal = True Then
+                If .WriteCount > 0 And .IniWtVal = True Then
                     For I = 0 To .CommWtNum - 1
                         '添加客户端---------
                         If I = (.CommWtNum - 1) Then
                             If .WriteCount > .CommWtLen Then
-                                MyPlcLength = .WriteCount Mod .CommWtLen
+                                MyPlcLength = .WriteCount - I * .CommWtLen
                             Else
                                 MyPlcLength = .WriteCount
                             End If
@@ -894,6 +895,7 @@ aaa:
             reg = Registry.LocalMachine
             Dim runKey As RegistryKey = reg.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run")
             runKey.SetValue(keyName, CObj(filePath))
+            runKey.Close()
             reg.Close()
         Catch ex As Exception
             Return False

@@ -25,7 +25,7 @@ Module Module2
     Declare Function SetTagProperties Lib "OLEPCS" Alias "_SetTagProperties@28" (ByVal TagHandle As Integer, ByVal PropertyID As Integer, ByRef Description As Byte, ByVal Value As Object) As Integer
 
     Declare Function ReadTag Lib "OLEPCS" Alias "_ReadTag@8" (ByVal TagHandle As Integer, ByRef Value As Object) As Integer
-    Declare Function ReadTagWithTimeStamp Lib "OLEPCS" Alias "_ReadTagWithTimeStamp&16" (ByVal TagHandle As Integer, ByRef Value As Object, ByRef Quality As Short, ByRef Timestamp As FileTime) As Integer
+    Declare Function ReadTagWithTimeStamp Lib "OLEPCS" Alias "_ReadTagWithTimeStamp@16" (ByVal TagHandle As Integer, ByRef Value As Object, ByRef Quality As Short, ByRef Timestamp As FileTime) As Integer
     Declare Function SuspendTagUpdates Lib "OLEPCS" Alias "_SuspendTagUpdates@8" (ByVal TagHandle As Integer, ByVal OnOff As Integer) As Integer
     Declare Function RemoveTag Lib "OLEPCS" Alias "_RemoveTag@4" (ByVal TagHandle As Integer) As Integer
 

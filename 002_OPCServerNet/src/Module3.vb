@@ -5,7 +5,7 @@ Imports System.Threading
 Imports System.IO
 Module Module3
     Private SerListen As Socket
-    Private SerClients As New SortedList
+    Private SerClients As SortedList = SortedList.Synchronized(New SortedList)
     Private SerThread As Thread
     Private SerRun As Boolean = False
     Public Function IniSender(ByVal IP As String, ByVal Port As UInt32) As Int16
@@ -60,13 +60,16 @@ Module Module3
         Dim LenData As Integer
         Dim Data As String = String.Empty
         Dim Client As Socket = DirectCast(cs, Socket)
+        Dim ConnectKey As String = ""
         Try
+            Dim ipe As IPEndPoint = DirectCast(Client.RemoteEndPoint, IPEndPoint)
+            ConnectKey = ipe.Address.ToString() & "-" & ipe.Port.ToString()
             Do While SerRun = True
                 DataServer = 0
                 Array.Clear(bytes, 0, bytes.Length)
                 LenData = Client.Receive(bytes)
                 Data = Encoding.UTF8.GetString(bytes, 0, LenData)
-                If UCase(Trim(Data)) = "STOP" Then
+                If LenData = 0 Or UCase(Trim(Data)) = "STOP" Then
                     Exit Do
                     Exit Sub
                 End If
@@ -77,6 +80,7 @@ Module Module3
         Catch ex As Exception
             Console.WriteLine("Thread error: " & ex.Message)
         End Try
+        SerClients.Remove(ConnectKey)
         Client.Close()
     End Sub
     Private Function CalReData(ByVal rec As String) As String

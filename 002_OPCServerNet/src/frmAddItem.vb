@@ -55,7 +55,7 @@ Public Class frmAddItem
             Exit Sub
         End If
 
-        If Sinx >= MyPlc(NIndex).WordLimit Then '索引号超出Plc量限制
+        If Sinx + (NMax - 1) * If(cmbDataType.SelectedIndex > 1, 2, 1) >= MyPlc(NIndex).WordLimit Then '索引号超出Plc量限制
             MsgBox("当前PLC站点的操作个数已经超出最大限制。", MsgBoxStyle.Exclamation, "添加变量")
             Added = False
             Exit Sub
@@ -75,6 +75,7 @@ Public Class frmAddItem
         For Cnt = 0 To NMax - 1
             AddItem(NIndex, Sinx, Cnt)
         Next
+        txtTagName.Text = ""
         frmMain.Fill_GrdData()
         Me.butAckAdd.Enabled = True
         Added = False
@@ -92,7 +93,7 @@ Public Class frmAddItem
     ''' <param name="AddOfst">地址索引</param>
     ''' <param name="Num">序号</param>
     Sub AddItem(ByVal PlcNum As Short, ByVal AddOfst As Short, ByVal Num As Short)
-        Dim I As UInt16
+        Dim I As Int16
         Dim Name As String
         Dim Cnt As UInt16
         Dim PlcIndex As Short
@@ -143,11 +144,11 @@ Public Class frmAddItem
             If MyTag(TagTotal).Name = MyTag(I).Name And TagTotal <> I Then
                 MyTag(TagTotal).Name = MyTag(TagTotal).Name & "_" & CStr(Cnt + 1)
                 Cnt = Cnt + 1
+                I = -1 '新名称从头再检索
             End If
         Next
 
         MaxGrdIndex = MaxGrdIndex + 1
-        txtTagName.Text = ""
         ' Leaves the box at the index after this tag, so a later batch continues from there: start
         ' 10, Int16, Num 2 gives 16.
         txtAddIndex.Text = AddOfst + (Num + 1) * DataBit

@@ -177,8 +177,9 @@ Partial Public Class frmMain
         Dim i As Integer, j As MsgBoxResult
 
         ' FrmClsCmd 0 means the close came from the window itself, so the form is hidden to the
-        ' tray instead of closing. Only the tray Exit item sets it to 1.
-        If FrmClsCmd = 0 Then
+        ' tray instead of closing. Only the tray Exit item sets it to 1; a Windows shutdown or
+        ' logoff closes it as well.
+        If FrmClsCmd = 0 And e.CloseReason <> CloseReason.WindowsShutDown Then
             e.Cancel = True
             Call butToTray_Click(Nothing, Nothing)
             Exit Sub

@@ -35,7 +35,7 @@ Partial Public Class frmMain
         TagFlag = Tag_AddNew()      '创建新标签
         If TagFlag = False Then Exit Sub
         '保存配置
-        Para_Save()
+        If Para_Save() = False Then Tag_Remove(0, MaxGrdIndex + 2) : Exit Sub
         Config_Save()
         '计算点数
         CalWordCount()
@@ -43,12 +43,12 @@ Partial Public Class frmMain
         '单次读写字数=通讯最大字数 
         '包个数=字数/单次读写字数
         '列包的长度=单次读写字数*包个数+尾数
-        IniWtVal = False   ' The new tags are seeded from the devices' write areas again.
         For i = 0 To MaxPlcIndex
             ' The packet length is reset to the protocol maximum on every start because a short
             ' station overwrites it with its total word count below.
             MyPlc(i).CommError = StationErr.空闲
             MyPlc(i).PlcLink = False
+            MyPlc(i).IniWtVal = False   ' The new tags are seeded from the device's write area again.
             If MyPlc(i).Protolcol = 0 Then
                 MyPlc(i).CommRdLen = 96
                 MyPlc(i).CommWtLen = 96
@@ -67,6 +67,8 @@ Partial Public Class frmMain
                 MyPlc(i).CommRdLen = MyPlc(i).ReadCount
             ElseIf ReadLeft > 0 Then
                 MyPlc(i).CommRdNum = CUShort(ReadBlock + 1)
+            Else
+                MyPlc(i).CommRdNum = CUShort(ReadBlock)
             End If
             ' The buffer always holds exactly ReadCount words, e.g. 2*96+8 = 200 gives indices 0
             ' to 199; a count of 0 gives an empty array.
@@ -79,14 +81,15 @@ Partial Public Class frmMain
                 MyPlc(i).CommWtLen = MyPlc(i).WriteCount
             ElseIf WriteLeft > 0 Then
                 MyPlc(i).CommWtNum = CUShort(WriteBlock + 1)
+            Else
+                MyPlc(i).CommWtNum = CUShort(WriteBlock)
             End If
             ' Same sizing as the read buffer, so PDW always holds exactly WriteCount words.
             ReDim MyPlc(i).PDW(WriteBlock * MyPlc(i).CommWtLen + WriteLeft - 1)
         Next
 
-        ' Only station 0 is checked for points; if it has none, no thread or timer starts even
-        ' when other stations have tags.
-        If MaxPlcIndex >= 0 And (MyPlc(0).ReadCount > 0 Or MyPlc(0).WriteCount > 0) Then
+        ' Threads and the timer start when any station in use has points.
+        If MaxPlcIndex >= 0 And MyPlc.Take(MaxPlcIndex + 1).Any(Function(p) p.ReadCount > 0 Or p.WriteCount > 0) Then
             ' SysRun is set before the threads are started.
             SysRun = True
             '初始化进行通讯的线程

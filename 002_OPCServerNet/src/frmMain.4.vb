@@ -20,6 +20,7 @@ Partial Public Class frmMain
             Dim SystemIniFile As IO.FileStream
 
             SystemIniFile = IO.File.Create(Application.StartupPath & "\Par.ini")
+            SystemIniFile.Close()
 
             ' A missing file is created empty and every setting keeps its current value.
             Return False
