@@ -16,7 +16,7 @@ Public Class CommTests
     Friend Shared Function Device(Dtu As Boolean, Address As UShort, Count As UShort, Optional Words() As Object = Nothing) As Object()
         Dim Handle As IntPtr, Data() As Object = Nothing
         Assert.Equal(0S, PPStartCommunication("127.0.0.1", 0, If(Dtu, "127.0.0.2", "127.0.0.1"), If(Dtu, 15503US, 15502US), Handle, 1000))
-        If Dtu Then RTU_Station(InvIS_Tab(Handle)) = 3
+        If Dtu Then RTU_Station(SlotOf(Handle)) = 3
         Assert.Equal(0S, If(Words Is Nothing, PPRead_HR(Handle, 1, Address, Count, Data), PPWrite_DR(Handle, 1, Address, Count, Words)))
         PPStopCommunication(Handle)
         Return Data

@@ -45,7 +45,7 @@ Public Class ServerTests
         Assert.Equal(2, MaxPlcIndex)
         Assert.Equal(15601, ServerPort)
         With MyPlc(2)
-            Assert.Equal({1, 15503, 5, 0, 10, 0, 20, 1, 0, 0, 1}, New Integer() {.Protolcol, .NetPort, .Station, .ReadArea, .ReadAdd, .WriteArea, .WriteAdd, .ReadExByte, .ReadExWord, .WriteExByte, .WriteExWord})
+            Assert.Equal({1, 15503, 5, 0, 10, 0, 20, 1, 0, 0, 1}, New Integer() {.Protocol, .NetPort, .Station, .ReadArea, .ReadAdd, .WriteArea, .WriteAdd, .ReadExByte, .ReadExWord, .WriteExByte, .WriteExWord})
             Assert.Equal("127.0.0.3", .IpAddress)
         End With
         Assert.Contains(vbTab & "127.0.0.3" & vbTab & "15503" & vbTab & "5" & vbTab & "0" & vbTab & "10", IO.File.ReadAllText(ParFile).Replace(ResourceStrings.StringTable.GetString(6172), vbTab))

@@ -28,7 +28,7 @@ Module Module1
         ''' </summary>
         Dim Handle As IntPtr      '连接句柄
         Dim IpAddress As String    '地址(对于串口就是PortName)
-        Dim Protolcol As UInt16    '通讯协议1-Modbus
+        Dim Protocol As UInt16    '通讯协议1-Modbus
         Dim NetPort As UInt32          'IP端口号
         Dim PeriodTime As Int32    '通讯周期
         Dim PDR() As Object        'PLC数据缓冲(输入区)
@@ -254,9 +254,9 @@ Module Module1
                     If CheckIP(.IpAddress) = False Then
                         ' -68 marks an address that fails CheckIP. For MyPlc(0) this is -168.
                         .CommError = -68 - (PlcNum + 1) * 100
-                        ' GoTo aaa jumps to the loop test, so a stop request still ends the loop
+                        ' GoTo NextPass jumps to the loop test, so a stop request still ends the loop
                         ' after the delay.
-                        Thread.Sleep(200) : GoTo aaa
+                        Thread.Sleep(200) : GoTo NextPass
                     End If
                     lReturn = PLC.EntLink(LocalIP, LocalPort, .IpAddress, .NetPort, "FF-FF-FF-FF", .Handle, 1000)
                     If lReturn <> 0 Then
@@ -267,7 +267,7 @@ Module Module1
                         ' -5 on MyPlc(2) gives -5-300 = -305.
                         .CommError = lReturn - (PlcNum + 1) * 100
                         Thread.Sleep(500)
-                        GoTo aaa
+                        GoTo NextPass
                     Else
                         .PlcLink = True        '表明建立连接成功
                         '2016-4-16
@@ -316,7 +316,7 @@ Module Module1
                             .PlcLink = False
                             .CommError = lReturn - (PlcNum + 1) * 100
                             Thread.Sleep(500)
-                            GoTo aaa
+                            GoTo NextPass
                         End If
                         '------------------
                         .PlcLink = True  '表明时连接成功之后的操作
@@ -356,7 +356,7 @@ Module Module1
                             .PlcLink = False
                             .CommError = lReturn - (PlcNum + 1) * 100
                             Thread.Sleep(500)
-                            GoTo aaa
+                            GoTo NextPass
                         End If
                         '------------------
                         .PlcLink = True  '表明时连接成功之后的操作
@@ -390,7 +390,7 @@ Module Module1
                             .PlcLink = False
                             .CommError = lReturn - (PlcNum + 1) * 100
                             Thread.Sleep(500)
-                            GoTo aaa
+                            GoTo NextPass
                         End If
                         .CommError = 0
                         .PlcLink = True  '表明时连接成功之后的操作
@@ -403,7 +403,7 @@ Module Module1
 
                 '2016-4-8
                 If .PeriodTime > 10 Then MyPlc(PlcNum).PeriodTime -= 5  '缩小差值,使 系统运行稳定3秒.??
-aaa:
+NextPass:
             Loop While SysReg = True And SysRun = True
         End With
     End Sub
@@ -428,7 +428,7 @@ aaa:
                 If .PlcLink = False Then
                     If CheckIP(.IpAddress) = False Then
                         .CommError = -68 - (DtuNum + 1) * 100
-                        Thread.Sleep(200) : GoTo aaa
+                        Thread.Sleep(200) : GoTo NextPass
                     End If
                     'Rtu数采
                     lReturn = DTU.EntLink(LocalIP, LocalPort, .IpAddress, .NetPort, "FF-FF-FF-FF", .Handle)
@@ -438,7 +438,7 @@ aaa:
                         .PlcLink = False
                         .CommError = lReturn - (DtuNum + 1) * 100
                         Thread.Sleep(500)
-                        GoTo aaa
+                        GoTo NextPass
                     Else
                         .PlcLink = True        '表明建立连接成功
                         '2016-4-16
@@ -485,7 +485,7 @@ aaa:
                             .PlcLink = False
                             .CommError = lReturn - (DtuNum + 1) * 100
                             Thread.Sleep(500)
-                            GoTo aaa
+                            GoTo NextPass
                         End If
                         '------------------
                         .PlcLink = True  '表明时连接成功之后的操作
@@ -519,7 +519,7 @@ aaa:
                             .PlcLink = False
                             .CommError = lReturn - (DtuNum + 1) * 100
                             Thread.Sleep(500)
-                            GoTo aaa
+                            GoTo NextPass
                         End If
                         '------------------
                         .PlcLink = True  '表明时连接成功之后的操作
@@ -552,7 +552,7 @@ aaa:
                             .PlcLink = False
                             .CommError = lReturn - (DtuNum + 1) * 100
                             Thread.Sleep(500)
-                            GoTo aaa
+                            GoTo NextPass
                         End If
                         .CommError = 0
                         .PlcLink = True  '表明时连接成功之后的操作
@@ -563,7 +563,7 @@ aaa:
 
                 '2016-4-8
                 If .PeriodTime > 10 Then MyPlc(DtuNum).PeriodTime -= 5  '缩小差值,使 系统运行稳定3秒.??
-aaa:
+NextPass:
             Loop While SysReg = True And SysRun = True
         End With
     End Sub
@@ -902,7 +902,7 @@ aaa:
         End Try
         Return True
     End Function
-    Public Function IsChanese(ByVal Text As String) As Boolean
+    Public Function IsChinese(ByVal Text As String) As Boolean
         Dim X As UInt16
         Dim StrLen As UInt16 = Len(Trim(Text))
         ' Blank text returns False. Otherwise the result is True when any character code is above
@@ -933,7 +933,7 @@ aaa:
             VT_I2 = 0
             VT_UI2 = 1
             VT_I4 = 2
-            VT_UR4 = 3
+            VT_R4 = 3
         End Enum
     End Class
 

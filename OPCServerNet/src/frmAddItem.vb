@@ -62,7 +62,7 @@ Public Class frmAddItem
         End If
 
         If Trim(txtTagName.Text) <> "" Then
-            If IsChanese(Trim(txtTagName.Text)) Then
+            If IsChinese(Trim(txtTagName.Text)) Then
                 MsgBox("变量名称不能为中文", MsgBoxStyle.Exclamation, "添加变量")
                 txtTagName.Text = ""
                 Added = False

@@ -73,7 +73,7 @@ Partial Public Class frmMain
                 ' The PLC index is the single character after "Plc", so "Plc3" loads into MyPlc(3)
                 ' and only 0 to 9 can be addressed.
                 plcx = Val(Mid(Trim(iStrLine(0)), 4, 1))
-                MyPlc(plcx).Protolcol = Val(iStrLine(1))
+                MyPlc(plcx).Protocol = Val(iStrLine(1))
                 MyPlc(plcx).IpAddress = Trim(iStrLine(2))
                 MyPlc(plcx).NetPort = Val(iStrLine(3))
                 MyPlc(plcx).Station = Val(iStrLine(4))
@@ -143,7 +143,7 @@ Partial Public Class frmMain
 
         ' Stored settings are used directly as list indexes, so each must be within the items of
         ' its combo box.
-        cmbProtocol.SelectedIndex = MyPlc(p).Protolcol
+        cmbProtocol.SelectedIndex = MyPlc(p).Protocol
         txtRemoteIP.Text = MyPlc(p).IpAddress
         txtRemotePort.Text = MyPlc(p).NetPort.ToString
         txtStation.Text = MyPlc(p).Station.ToString
@@ -506,18 +506,18 @@ Partial Public Class frmMain
 
         Config_Load = False
 
-        Dim th As IO.StreamReader = New IO.StreamReader(Application.StartupPath & "\Tag.ini", System.Text.Encoding.Default)
+        Dim IniFile As IO.StreamReader = New IO.StreamReader(Application.StartupPath & "\Tag.ini", System.Text.Encoding.Default)
 
-        While th.Peek > 0
+        While IniFile.Peek > 0
             '逐行读取INI 文本文件内容
-            LineText(Liner) = th.ReadLine
+            LineText(Liner) = IniFile.ReadLine
 
             Liner = Liner + 1
 
         End While
 
-        th.Close()
-        th.Dispose()
+        IniFile.Close()
+        IniFile.Dispose()
 
         LineTotal = Liner - 1
 
@@ -535,7 +535,7 @@ Partial Public Class frmMain
                     MaxGrdIndex = Val(iStrLine(1))
                 Else
                     '判断是否英文名
-                    If IsChanese(Trim(iStrLine(1))) Then
+                    If IsChinese(Trim(iStrLine(1))) Then
                         Continue For
                     End If
 
@@ -594,7 +594,7 @@ Partial Public Class frmMain
         Me.UpPara(p)
     End Sub
 
-    Private Sub cmbDataArea_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cmbReadArea.SelectedIndexChanged
+    Private Sub cmbReadArea_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cmbReadArea.SelectedIndexChanged
         ' Only the first two read areas can be chosen.
         If cmbReadArea.SelectedIndex >= 2 Then
             cmbReadArea.SelectedIndex = 1

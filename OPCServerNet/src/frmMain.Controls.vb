@@ -50,7 +50,7 @@ Partial Public Class frmMain
             frmTagEdit.EditUp(EditTagIndex)
         End If
     End Sub
-    Private Sub cmbProtolcol_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbProtocol.SelectedIndexChanged
+    Private Sub cmbProtocol_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbProtocol.SelectedIndexChanged
         '*本版本只支持Modbus各种协议和透传,下面段屏蔽其它的协议
         If cmbProtocol.SelectedIndex >= 2 Then
             cmbProtocol.SelectedIndex = 1

@@ -49,10 +49,10 @@ Partial Public Class frmMain
             MyPlc(i).CommError = StationErr.空闲
             MyPlc(i).PlcLink = False
             MyPlc(i).IniWtVal = False   ' The new tags are seeded from the device's write area again.
-            If MyPlc(i).Protolcol = 0 Then
+            If MyPlc(i).Protocol = 0 Then
                 MyPlc(i).CommRdLen = 96
                 MyPlc(i).CommWtLen = 96
-            ElseIf MyPlc(i).Protolcol = 1 Then
+            ElseIf MyPlc(i).Protocol = 1 Then
                 MyPlc(i).CommRdLen = 30 '保持30
                 MyPlc(i).CommWtLen = 30
             End If
@@ -95,7 +95,7 @@ Partial Public Class frmMain
             '初始化进行通讯的线程
             ReDim MyThread(0 To MaxPlcIndex)
             For i = 0 To MaxPlcIndex
-                If MyPlc(i).Protolcol = 0 Then
+                If MyPlc(i).Protocol = 0 Then
                     ' Protocol 0 stations use InvokePlcComm and all others use InvokeDtuComm; each
                     ' thread gets its station index.
                     MyThread(i) = New Thread(AddressOf InvokePlcComm)
@@ -377,7 +377,7 @@ Partial Public Class frmMain
         ' Only the station selected in cmbCurrPlc is read from the controls; every other station
         ' keeps its stored values.
         PlcMark = CShort(cmbCurrPlc.SelectedIndex)
-        MyPlc(PlcMark).Protolcol = CUShort(cmbProtocol.SelectedIndex)
+        MyPlc(PlcMark).Protocol = CUShort(cmbProtocol.SelectedIndex)
         MyPlc(PlcMark).IpAddress = Trim(txtRemoteIP.Text)
         MyPlc(PlcMark).NetPort = CUInt(Val(txtRemotePort.Text))
         MyPlc(PlcMark).Station = CUShort(Val(txtStation.Text))
@@ -418,7 +418,7 @@ Partial Public Class frmMain
         '保存模块参数
         For i = 0 To MaxPlcIndex
             ' One line per station up to MaxPlcIndex; stations above it are not written.
-            strTemp = strTemp & ResourceStrings.StringTable.GetString(1394) & i & ResourceStrings.StringTable.GetString(6172) & MyPlc(i).Protolcol & ResourceStrings.StringTable.GetString(6172) & MyPlc(i).IpAddress _
+            strTemp = strTemp & ResourceStrings.StringTable.GetString(1394) & i & ResourceStrings.StringTable.GetString(6172) & MyPlc(i).Protocol & ResourceStrings.StringTable.GetString(6172) & MyPlc(i).IpAddress _
             & ResourceStrings.StringTable.GetString(6172) & MyPlc(i).NetPort & ResourceStrings.StringTable.GetString(6172) & MyPlc(i).Station _
             & ResourceStrings.StringTable.GetString(6172) & MyPlc(i).ReadArea & ResourceStrings.StringTable.GetString(6172) & MyPlc(i).ReadAdd _
             & ResourceStrings.StringTable.GetString(6172) & MyPlc(i).WriteArea & ResourceStrings.StringTable.GetString(6172) & MyPlc(i).WriteAdd _

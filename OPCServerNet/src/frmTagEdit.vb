@@ -64,7 +64,7 @@ Public Class frmTagEdit
                     MyTag(Item).Value = CType(Val(txtData.Text), UInt16)
                 Case TagField.eDataType.VT_I4 '长整形
                     MyTag(Item).Value = CType(Val(txtData.Text), Int32)
-                Case TagField.eDataType.VT_UR4 '浮点型
+                Case TagField.eDataType.VT_R4 '浮点型
                     MyTag(Item).Value = CType(Val(txtData.Text), Single)
             End Select
         Catch ex As Exception

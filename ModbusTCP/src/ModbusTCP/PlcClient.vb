@@ -26,79 +26,79 @@ Public Class PlcClient
 
     ''' <summary>
     ''' This is the default property, so client(handle) reads or writes this flag. A handle that
-    ''' InvIS_Tab cannot map to a valid slot reads as False, and a write to it is silently dropped.
+    ''' SlotOf cannot map to a valid slot reads as False, and a write to it is silently dropped.
     ''' </summary>
     Default Public Property ReadExchangeByte(Handle As IntPtr) As Boolean
         '描述：读 IOExchange 字节状态
         Get
-            Dim HNR_connect As Short = PlcInterop.PlcNativeApi.InvIS_Tab(Handle)
-            ' The bound comes from ES_GS, so IOE_Conv must be at least as long as ES_GS. Or
+            Dim Slot As Short = PlcInterop.PlcNativeApi.SlotOf(Handle)
+            ' The bound comes from ES_GS, so ReadByteSwap must be at least as long as ES_GS. Or
             ' evaluates both sides, which is harmless here.
-            If HNR_connect < 0 Or HNR_connect > UBound(PlcInterop.PlcNativeApi.ES_GS) Then
+            If Slot < 0 Or Slot > UBound(PlcInterop.PlcNativeApi.ES_GS) Then
                 Return False
             End If
-            Return PlcInterop.PlcNativeApi.IOE_Conv(HNR_connect)
+            Return PlcInterop.PlcNativeApi.ReadByteSwap(Slot)
         End Get
         Set(value As Boolean)
-            Dim HNR_connect As Short = PlcInterop.PlcNativeApi.InvIS_Tab(Handle)
-            If HNR_connect < 0 Or HNR_connect > UBound(PlcInterop.PlcNativeApi.ES_GS) Then
+            Dim Slot As Short = PlcInterop.PlcNativeApi.SlotOf(Handle)
+            If Slot < 0 Or Slot > UBound(PlcInterop.PlcNativeApi.ES_GS) Then
                 Exit Property
             End If
-            PlcInterop.PlcNativeApi.IOE_Conv(HNR_connect) = value
+            PlcInterop.PlcNativeApi.ReadByteSwap(Slot) = value
         End Set
     End Property
 
     Public Property ReadExchangeWord(Handle As IntPtr) As Boolean
         '描述：读 IOExchange 字状态
         Get
-            Dim HNR_connect As Short = PlcInterop.PlcNativeApi.InvIS_Tab(Handle)
-            If HNR_connect < 0 Or HNR_connect > UBound(PlcInterop.PlcNativeApi.ES_GS) Then
+            Dim Slot As Short = PlcInterop.PlcNativeApi.SlotOf(Handle)
+            If Slot < 0 Or Slot > UBound(PlcInterop.PlcNativeApi.ES_GS) Then
                 Return False
             End If
-            Return PlcInterop.PlcNativeApi.IOE_HConv(HNR_connect)
+            Return PlcInterop.PlcNativeApi.ReadWordSwap(Slot)
         End Get
         Set(value As Boolean)
-            Dim HNR_connect As Short = PlcInterop.PlcNativeApi.InvIS_Tab(Handle)
-            If HNR_connect < 0 Or HNR_connect > UBound(PlcInterop.PlcNativeApi.ES_GS) Then
+            Dim Slot As Short = PlcInterop.PlcNativeApi.SlotOf(Handle)
+            If Slot < 0 Or Slot > UBound(PlcInterop.PlcNativeApi.ES_GS) Then
                 Exit Property
             End If
-            PlcInterop.PlcNativeApi.IOE_HConv(HNR_connect) = value
+            PlcInterop.PlcNativeApi.ReadWordSwap(Slot) = value
         End Set
     End Property
 
     Public Property WriteExchangeByte(Handle As IntPtr) As Boolean
         '描述：读 WriteExchange 字节状态
         Get
-            Dim HNR_connect As Short = PlcInterop.PlcNativeApi.InvIS_Tab(Handle)
-            If HNR_connect < 0 Or HNR_connect > UBound(PlcInterop.PlcNativeApi.ES_GS) Then
+            Dim Slot As Short = PlcInterop.PlcNativeApi.SlotOf(Handle)
+            If Slot < 0 Or Slot > UBound(PlcInterop.PlcNativeApi.ES_GS) Then
                 Return False
             End If
-            Return PlcInterop.PlcNativeApi.NEW_EX_O(HNR_connect)
+            Return PlcInterop.PlcNativeApi.WriteByteSwap(Slot)
         End Get
         Set(value As Boolean)
-            Dim HNR_connect As Short = PlcInterop.PlcNativeApi.InvIS_Tab(Handle)
-            If HNR_connect < 0 Or HNR_connect > UBound(PlcInterop.PlcNativeApi.ES_GS) Then
+            Dim Slot As Short = PlcInterop.PlcNativeApi.SlotOf(Handle)
+            If Slot < 0 Or Slot > UBound(PlcInterop.PlcNativeApi.ES_GS) Then
                 Exit Property
             End If
-            PlcInterop.PlcNativeApi.NEW_EX_O(HNR_connect) = value
+            PlcInterop.PlcNativeApi.WriteByteSwap(Slot) = value
         End Set
     End Property
 
     Public Property WriteExchangeWord(Handle As IntPtr) As Boolean
         '描述：读 WriteExchange 字状态
         Get
-            Dim HNR_connect As Short = PlcInterop.PlcNativeApi.InvIS_Tab(Handle)
-            If HNR_connect < 0 Or HNR_connect > UBound(PlcInterop.PlcNativeApi.ES_GS) Then
+            Dim Slot As Short = PlcInterop.PlcNativeApi.SlotOf(Handle)
+            If Slot < 0 Or Slot > UBound(PlcInterop.PlcNativeApi.ES_GS) Then
                 Return False
             End If
-            Return PlcInterop.PlcNativeApi.NEW_EX_HO(HNR_connect)
+            Return PlcInterop.PlcNativeApi.WriteWordSwap(Slot)
         End Get
         Set(value As Boolean)
-            Dim HNR_connect As Short = PlcInterop.PlcNativeApi.InvIS_Tab(Handle)
-            If HNR_connect < 0 Or HNR_connect > UBound(PlcInterop.PlcNativeApi.ES_GS) Then
+            Dim Slot As Short = PlcInterop.PlcNativeApi.SlotOf(Handle)
+            If Slot < 0 Or Slot > UBound(PlcInterop.PlcNativeApi.ES_GS) Then
                 Exit Property
             End If
-            PlcInterop.PlcNativeApi.NEW_EX_HO(HNR_connect) = value
+            PlcInterop.PlcNativeApi.WriteWordSwap(Slot) = value
         End Set
     End Property
 

@@ -16,10 +16,10 @@ Namespace PlcInterop
 Public Module PlcNativeApi
 
     Public ES_GS(15) As TcpClient
-    Public IOE_Conv(15) As Boolean
-    Public IOE_HConv(15) As Boolean
-    Public NEW_EX_O(15) As Boolean
-    Public NEW_EX_HO(15) As Boolean
+    Public ReadByteSwap(15) As Boolean
+    Public ReadWordSwap(15) As Boolean
+    Public WriteByteSwap(15) As Boolean
+    Public WriteWordSwap(15) As Boolean
     Public RTU_Station(15) As Integer
     Private HandleOf(15) As Long
     Private HandleCount As Long
@@ -43,7 +43,7 @@ Public Module PlcNativeApi
             Dim slot As Integer = Array.IndexOf(ES_GS, Nothing)
             If slot < 0 Then Client.Close() : Return -4
             ES_GS(slot) = Client
-            IOE_Conv(slot) = False : IOE_HConv(slot) = False : NEW_EX_O(slot) = False : NEW_EX_HO(slot) = False
+            ReadByteSwap(slot) = False : ReadWordSwap(slot) = False : WriteByteSwap(slot) = False : WriteWordSwap(slot) = False
             RTU_Station(slot) = -1
             HandleCount += 1
             HandleOf(slot) = HandleCount * 16 + slot
@@ -53,14 +53,14 @@ Public Module PlcNativeApi
     End Function
 
     ''' <summary>The slot of an open connection's handle, or -1.</summary>
-    Public Function InvIS_Tab(Handle As IntPtr) As Short
+    Public Function SlotOf(Handle As IntPtr) As Short
         Dim slot As Integer = CInt(Handle.ToInt64() And 15)
         If Handle.ToInt64() <= 0 OrElse HandleOf(slot) <> Handle.ToInt64() OrElse ES_GS(slot) Is Nothing Then Return -1
         Return slot
     End Function
 
     Public Function PPStopCommunication(Handle As IntPtr) As Short
-        Dim slot As Short = InvIS_Tab(Handle)
+        Dim slot As Short = SlotOf(Handle)
         If slot < 0 Then Return -3
         ES_GS(slot).Close()
         ES_GS(slot) = Nothing
@@ -84,7 +84,7 @@ Public Module PlcNativeApi
     End Function
 
     Public Function PPWrite_DQ(Handle As IntPtr, ValType As Integer, Address As UShort, Count As UShort, ByRef Data() As Object) As Short
-        Dim slot As Short = InvIS_Tab(Handle)
+        Dim slot As Short = SlotOf(Handle)
         If slot < 0 Then Return -3
         Dim Packed((Count + 7) \ 8 - 1) As Byte
         Try
@@ -100,7 +100,7 @@ Public Module PlcNativeApi
     End Function
 
     Public Function PPWrite_DR(Handle As IntPtr, ValType As Integer, Address As UShort, Count As UShort, ByRef Data() As Object) As Short
-        Dim slot As Short = InvIS_Tab(Handle)
+        Dim slot As Short = SlotOf(Handle)
         If slot < 0 Then Return -3
         Dim Size As Integer = WordsOf(ValType)
         If Size = 0 Or Count = 0 Then Return -6
@@ -112,7 +112,7 @@ Public Module PlcNativeApi
         Catch ex As Exception
             Return -6
         End Try
-        Swap(Words, NEW_EX_O(slot), NEW_EX_HO(slot))
+        Swap(Words, WriteByteSwap(slot), WriteWordSwap(slot))
         Dim Pdu As New List(Of Byte) From {16, Hi(Address), Lo(Address), Hi(Words.Length), Lo(Words.Length), CByte(Words.Length * 2)}
         For Each w As UShort In Words
             Pdu.Add(Hi(w)) : Pdu.Add(Lo(w))
@@ -141,7 +141,7 @@ Public Module PlcNativeApi
     End Function
 
     Private Function ReadArea(Fc As Byte, Handle As IntPtr, ValType As Integer, Address As UShort, Count As UShort, ByRef Redata() As Object) As Short
-        Dim slot As Short = InvIS_Tab(Handle)
+        Dim slot As Short = SlotOf(Handle)
         If slot < 0 Then Return -3
         Dim Size As Integer = If(Fc <= 2, 1, WordsOf(ValType))
         If Size = 0 Or Count = 0 Then Return -6
@@ -160,7 +160,7 @@ Public Module PlcNativeApi
         For i As Integer = 0 To Words.Length - 1
             Words(i) = CUShort(Reply(2 + 2 * i) * 256 + Reply(3 + 2 * i))
         Next
-        Swap(Words, IOE_Conv(slot), IOE_HConv(slot))
+        Swap(Words, ReadByteSwap(slot), ReadWordSwap(slot))
         For i As Integer = 0 To Count - 1
             Redata(i) = FromWords(ValType, Words, i * Size)
         Next

@@ -30,7 +30,7 @@ Public Class PlcClient
     End Function
 
     Private Sub SetStation(Handle As IntPtr, Station As UShort)
-        Dim slot As Short = PlcInterop.PlcNativeApi.InvIS_Tab(Handle)
+        Dim slot As Short = PlcInterop.PlcNativeApi.SlotOf(Handle)
         If slot >= 0 Then PlcInterop.PlcNativeApi.RTU_Station(slot) = Station
     End Sub
 
