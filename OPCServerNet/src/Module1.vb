@@ -183,9 +183,9 @@ Module Module1
         Dim MyPlcIndex As UInt16
         DeviceErrInt = 0
         For I = 0 To MaxGrdIndex
-            If Itemhandle = MyTag(I).Handle And MyTag(I).ReadWrite > 0 Then
+            If Itemhandle = MyTag(I).Handle And MyTag(I).ReadWrite > eReadWrite.ReadOnly Then
                 MyTag(I).Value = newValue
-                DeviceErrInt = UpdateTag(MyTag(I).Handle, MyTag(I).Value, 192)
+                DeviceErrInt = UpdateTag(MyTag(I).Handle, MyTag(I).Value, OPCQuality.OPC_QUALITY_GOOD)
                 TagToPlc(I) '写值写入到 Plc
                 Exit Sub
             End If
@@ -722,29 +722,29 @@ NextPass:
         Dim FlagUpTag As Boolean
         For MyTagIndex = 0 To MaxGrdIndex
             FlagUpTag = False
-            If MyTag(MyTagIndex).ReadWrite > 0 Then '只有可写的点才有效
+            If MyTag(MyTagIndex).ReadWrite > eReadWrite.ReadOnly Then '只有可写的点才有效
                 MyPlcIndex = MyTag(MyTagIndex).PlcIndex
                 If MyPlc(MyPlcIndex).CommError <> 0 Or MyPlc(MyPlcIndex).WriteCount <= 0 Then Continue For
                 Select Case MyTag(MyTagIndex).DataType
-                    Case 0 'bit
+                    Case TagField.eDataType.VT_I2 'bit
                         ItemValueUint = MyPlc(MyPlcIndex).PDW(MyTag(MyTagIndex).AddIndex)
                         If MyTag(MyTagIndex).Value <> ItemValueUint Then
                             MyTag(MyTagIndex).Value = ItemValueUint
                             FlagUpTag = True
                         End If
-                    Case 1 'Uint
+                    Case TagField.eDataType.VT_UI2 'Uint
                         ItemValueUint = IntToUint16(MyPlc(MyPlcIndex).PDW(MyTag(MyTagIndex).AddIndex))
                         If MyTag(MyTagIndex).Value <> ItemValueUint Then
                             MyTag(MyTagIndex).Value = ItemValueUint
                             FlagUpTag = True
                         End If
-                    Case 2 'Dint
+                    Case TagField.eDataType.VT_I4 'Dint
                         ItemValueInt32 = Int2ToDint(MyPlc(MyPlcIndex).PDW(MyTag(MyTagIndex).AddIndex), MyPlc(MyPlcIndex).PDW(MyTag(MyTagIndex).AddIndex + 1))
                         If MyTag(MyTagIndex).Value <> ItemValueInt32 Then '判断数据是否变化,再更新
                             MyTag(MyTagIndex).Value = ItemValueInt32
                             FlagUpTag = True
                         End If
-                    Case 3 'float
+                    Case TagField.eDataType.VT_R4 'float
                         ItemValueInt32 = Int2ToDint(MyPlc(MyPlcIndex).PDW(MyTag(MyTagIndex).AddIndex), MyPlc(MyPlcIndex).PDW(MyTag(MyTagIndex).AddIndex + 1))
                         '转化为single
                         lReturn = PLC.DataConvert(ModbusTCP.PlcClient.DataType.DINT32, ItemValueInt32, ModbusTCP.PlcClient.DataType.REAL32, ItemValueSng)
@@ -757,7 +757,7 @@ NextPass:
                         End If
                 End Select
                 If FlagUpTag = True Then
-                    UpdateTag(MyTag(MyTagIndex).Handle, MyTag(MyTagIndex).Value, 192)
+                    UpdateTag(MyTag(MyTagIndex).Handle, MyTag(MyTagIndex).Value, OPCQuality.OPC_QUALITY_GOOD)
                 End If
                 If SysRun = False Then Exit For
             End If
@@ -780,26 +780,26 @@ NextPass:
             FlagUpTag = False
             ' Only read-only tags are refreshed here. Writable tags are set from PDW by IniWtTag
             ' and by client writes.
-            If MyTag(MyTagIndex).ReadWrite > 0 Then Continue For '只有可读的点才有效
+            If MyTag(MyTagIndex).ReadWrite > eReadWrite.ReadOnly Then Continue For '只有可读的点才有效
             MyPlcIndex = MyTag(MyTagIndex).PlcIndex
             ' Tags of a PLC with a nonzero CommError keep their last value while its link is down.
             If MyPlc(MyPlcIndex).CommError <> 0 Or MyPlc(MyPlcIndex).ReadCount <= 0 Then Continue For
             MyAddIndex = MyTag(MyTagIndex).AddIndex
             '从PLC提取数据
             Select Case MyTag(MyTagIndex).DataType
-                Case 0 'bit
+                Case TagField.eDataType.VT_I2 'bit
                     ItemValueUint = MyPlc(MyPlcIndex).PDR(MyAddIndex)
                     If MyTag(MyTagIndex).Value <> ItemValueUint Then
                         MyTag(MyTagIndex).Value = ItemValueUint
                         FlagUpTag = True
                     End If
-                Case 1 'Uint
+                Case TagField.eDataType.VT_UI2 'Uint
                     ItemValueUint = IntToUint16(MyPlc(MyPlcIndex).PDR(MyAddIndex))
                     If MyTag(MyTagIndex).Value <> ItemValueUint Then
                         MyTag(MyTagIndex).Value = ItemValueUint
                         FlagUpTag = True
                     End If
-                Case 2 'Dint
+                Case TagField.eDataType.VT_I4 'Dint
                     ' A double word takes two PDR words, with the word at AddIndex as the high
                     ' half. Float tags use the same pair and reinterpret its bits through
                     ' DataConvert.
@@ -808,7 +808,7 @@ NextPass:
                         MyTag(MyTagIndex).Value = ItemValueInt32
                         FlagUpTag = True
                     End If
-                Case 3 'float
+                Case TagField.eDataType.VT_R4 'float
                     ItemValueInt32 = Int2ToDint(MyPlc(MyPlcIndex).PDR(MyAddIndex), MyPlc(MyPlcIndex).PDR(MyAddIndex + 1))
                     '转化为single
                     lReturn = PLC.DataConvert(ModbusTCP.PlcClient.DataType.DINT32, ItemValueInt32, ModbusTCP.PlcClient.DataType.REAL32, ItemValueSng)
@@ -824,7 +824,7 @@ NextPass:
 
             End Select
             If FlagUpTag = True Then
-                UpdateTag(MyTag(MyTagIndex).Handle, MyTag(MyTagIndex).Value, 192)
+                UpdateTag(MyTag(MyTagIndex).Handle, MyTag(MyTagIndex).Value, OPCQuality.OPC_QUALITY_GOOD)
             End If
             If SysRun = False Then Exit For
         Next
@@ -839,21 +839,21 @@ NextPass:
         Dim ItemValueInt32 As Int32 = 0
         Dim ItemValueSng As Single = 0
         If Index >= 0 Then
-            If MyTag(Index).ReadWrite <= 0 Then Return True '只有可写的点才有效
+            If MyTag(Index).ReadWrite <= eReadWrite.ReadOnly Then Return True '只有可写的点才有效
             MyPlcIndex = MyTag(Index).PlcIndex
             MyAddIndex = MyTag(Index).AddIndex
             Select Case MyTag(Index).DataType
-                Case 0 'bit
+                Case TagField.eDataType.VT_I2 'bit
                     MyPlc(MyPlcIndex).PDW(MyAddIndex) = MyTag(Index).Value
-                Case 1 'UInt
+                Case TagField.eDataType.VT_UI2 'UInt
                     ' Client values from 0 to 65535 are stored as signed words, so 40000 becomes
                     ' -25536.
                     MyPlc(MyPlcIndex).PDW(MyAddIndex) = UintToInt16(MyTag(Index).Value)
-                Case 2 'Dint
+                Case TagField.eDataType.VT_I4 'Dint
                     ' DintToInt2 puts the high half at AddIndex and the low half at AddIndex+1,
                     ' the same order PlcToTag reads.
                     DintToInt2(MyTag(Index).Value, MyPlc(MyPlcIndex).PDW(MyAddIndex), MyPlc(MyPlcIndex).PDW(MyAddIndex + 1))
-                Case 3 'Float
+                Case TagField.eDataType.VT_R4 'Float
                     ItemValueSng = MyTag(Index).Value
                     '转换为整数
                     PLC.DataConvert(ModbusTCP.PlcClient.DataType.REAL32, ItemValueSng, ModbusTCP.PlcClient.DataType.DINT32, ItemValueInt32)
@@ -863,17 +863,17 @@ NextPass:
             Return True
         Else
             For MyTagIndex = 0 To MaxGrdIndex
-                If MyTag(MyTagIndex).ReadWrite > 0 Then
+                If MyTag(MyTagIndex).ReadWrite > eReadWrite.ReadOnly Then
                     MyPlcIndex = MyTag(MyTagIndex).PlcIndex
                     MyAddIndex = MyTag(MyTagIndex).AddIndex
                     Select Case MyTag(MyTagIndex).DataType
-                        Case 0 'bit
+                        Case TagField.eDataType.VT_I2 'bit
                             MyPlc(MyPlcIndex).PDW(MyAddIndex) = MyTag(MyTagIndex).Value
-                        Case 1 'UInt
+                        Case TagField.eDataType.VT_UI2 'UInt
                             MyPlc(MyPlcIndex).PDW(MyAddIndex) = UintToInt16(MyTag(MyTagIndex).Value)
-                        Case 2 'Dint
+                        Case TagField.eDataType.VT_I4 'Dint
                             DintToInt2(MyTag(MyTagIndex).Value, MyPlc(MyPlcIndex).PDW(MyAddIndex), MyPlc(MyPlcIndex).PDW(MyAddIndex + 1))
-                        Case 3 'Float
+                        Case TagField.eDataType.VT_R4 'Float
                             ItemValueSng = MyTag(MyTagIndex).Value
                             '转换为整数
                             PLC.DataConvert(ModbusTCP.PlcClient.DataType.REAL32, ItemValueSng, ModbusTCP.PlcClient.DataType.DINT32, ItemValueInt32)

@@ -106,17 +106,17 @@ Module Module3
             If Trim(Name(1)) = "READ" Then
                 Return (MyTag(idx).Value.ToString & ";" & Trim(Name(0)) & ";")
             Else
-                If Not Trim(Name(1)) = "READ" And Not MyTag(idx).ReadWrite > 0 Then Return "NULL" ' phai yeu cau dac biet
-                If Not Trim(Name(1)) = "READ" And MyTag(idx).ReadWrite > 0 Then
+                If Not Trim(Name(1)) = "READ" And Not MyTag(idx).ReadWrite > eReadWrite.ReadOnly Then Return "NULL" ' phai yeu cau dac biet
+                If Not Trim(Name(1)) = "READ" And MyTag(idx).ReadWrite > eReadWrite.ReadOnly Then
                     Try
                         Select Case MyTag(i).DataType
-                            Case 0
+                            Case TagField.eDataType.VT_I2
                                 MyTag(idx).Value = CShort(Val(Name(1)))
-                            Case 1
+                            Case TagField.eDataType.VT_UI2
                                 MyTag(idx).Value = CUShort(Val(Name(1)))
-                            Case 2
+                            Case TagField.eDataType.VT_I4
                                 MyTag(idx).Value = CInt(Val(Name(1)))
-                            Case 3
+                            Case TagField.eDataType.VT_R4
                                 MyTag(idx).Value = CSng(Val(Name(1)))
                         End Select
                         TagToPlc(idx)

@@ -130,7 +130,7 @@ Public Class frmAddItem
         MyTag(TagTotal).PlcIndex = PlcIndex
 
         If Trim(txtTagName.Text) = "" Then '名称为空
-            If MyTag(TagTotal).ReadWrite = 0 Then '只读
+            If MyTag(TagTotal).ReadWrite = eReadWrite.ReadOnly Then '只读
                 MyTag(TagTotal).Name = Name & "_" & StrMemory(MyPlc(PlcIndex).ReadArea) & CStr(MyPlc(PlcIndex).ReadAdd + MyTag(TagTotal).AddIndex)
             Else '只写
                 MyTag(TagTotal).Name = Name & "_" & StrMemory(MyPlc(PlcIndex).WriteArea) & CStr(MyPlc(PlcIndex).WriteAdd + MyTag(TagTotal).AddIndex)

@@ -207,7 +207,7 @@ Partial Public Class frmMain
                 LastStatus = MinStatus
                 ' The entry just past the last grid tag carries the overall status code; it is
                 ' only pushed when the code changes, not on every tick.
-                f = UpdateTag(MyTag(MaxGrdIndex + 1).Handle, LastStatus, 192)
+                f = UpdateTag(MyTag(MaxGrdIndex + 1).Handle, LastStatus, OPCQuality.OPC_QUALITY_GOOD)
                 MyTag(MaxGrdIndex + 1).Value = LastStatus
             End If
 
@@ -425,7 +425,7 @@ Partial Public Class frmMain
                 s = "Dec"
             End If
 
-            If MyTag(i).ReadWrite = 0 Then
+            If MyTag(i).ReadWrite = eReadWrite.ReadOnly Then
                 ' + binds tighter than &, so the base address and offset add first. For example,
                 ' ReadAdd 100 and AddIndex 5 give the area prefix followed by 105.
                 grdData.Rows(i).Cells(3).Value = StrMemory(MyPlc(p).ReadArea) & MyPlc(p).ReadAdd + MyTag(i).AddIndex

@@ -142,7 +142,7 @@ Partial Public Class frmMain
         ' are not counted.
         For i = 0 To MaxGrdIndex
             PlcMark = MyTag(i).PlcIndex
-            If MyTag(i).ReadWrite = 0 Then
+            If MyTag(i).ReadWrite = eReadWrite.ReadOnly Then
                 If MyTag(i).AddIndex > MyPlc(PlcMark).ReadCount Then MyPlc(PlcMark).ReadCount = CShort(MyTag(i).AddIndex)
             End If
             If MyTag(i).ReadWrite = 1 Then
@@ -279,20 +279,20 @@ Partial Public Class frmMain
             MyTag(i).Name = Trim(CStr(grdData.Rows(i).Cells(1).Value))
             Tagbyte = StringToByte(MyTag(i).Name)
 
-            If MyTag(i).ReadWrite > 0 Then
+            If MyTag(i).ReadWrite > eReadWrite.ReadOnly Then
                 canwrite = True
             Else
                 canwrite = False
             End If
 
             ' The initial value is a Double for DataType 3 and an Integer for every other type.
-            If MyTag(i).DataType = 3 Then
+            If MyTag(i).DataType = TagField.eDataType.VT_R4 Then
                 setvalue = 0.0
             Else
                 setvalue = 0
             End If
 
-            MyTag(i).Handle = CreateTag(Tagbyte(0), setvalue, 192, canwrite)
+            MyTag(i).Handle = CreateTag(Tagbyte(0), setvalue, OPCQuality.OPC_QUALITY_GOOD, canwrite)
             MyTag(i).Value = 0
         Next
 
@@ -302,7 +302,7 @@ Partial Public Class frmMain
         'the server is rejected by OPC Client Test 2.04
         MyTag(MaxGrdIndex + 1).Name = ResourceStrings.StringTable.GetString(6038)
         Tagbyte = StringToByte(MyTag(MaxGrdIndex + 1).Name)
-        MyTag(MaxGrdIndex + 1).Handle = CreateTag(Tagbyte(0), 0, 192, 0)
+        MyTag(MaxGrdIndex + 1).Handle = CreateTag(Tagbyte(0), 0, OPCQuality.OPC_QUALITY_GOOD, 0)
         MyTag(MaxGrdIndex + 1).Value = 0
 
         Return True

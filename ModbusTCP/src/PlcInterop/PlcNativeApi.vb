@@ -3,6 +3,7 @@ Option Explicit On
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
+Imports DataType = ModbusTCP.PlcClient.DataType
 
 Namespace PlcInterop
 ''' <summary>
@@ -225,8 +226,8 @@ Public Module PlcNativeApi
 
     Private Function WordsOf(ValType As Integer) As Integer
         Select Case ValType
-            Case 1, 2, 6 : Return 1
-            Case 3, 4, 5 : Return 2
+            Case DataType.INT16, DataType.UINT16, DataType.BIN16 : Return 1
+            Case DataType.DINT32, DataType.HEX32, DataType.REAL32 : Return 2
         End Select
         Return 0
     End Function
@@ -246,11 +247,11 @@ Public Module PlcNativeApi
     Private Sub ToWords(ValType As Integer, Value As Object, Words() As UShort, i As Integer)
         Dim u As UInteger
         Select Case ValType
-            Case 1 : Words(i) = CUShort(CShort(Value) And &HFFFF) : Return
-            Case 2, 6 : Words(i) = CUShort(Value) : Return
-            Case 3 : u = BitConverter.ToUInt32(BitConverter.GetBytes(CInt(Value)), 0)
-            Case 4 : u = CUInt(Value)
-            Case 5 : u = BitConverter.ToUInt32(BitConverter.GetBytes(CSng(Value)), 0)
+            Case DataType.INT16 : Words(i) = CUShort(CShort(Value) And &HFFFF) : Return
+            Case DataType.UINT16, DataType.BIN16 : Words(i) = CUShort(Value) : Return
+            Case DataType.DINT32 : u = BitConverter.ToUInt32(BitConverter.GetBytes(CInt(Value)), 0)
+            Case DataType.HEX32 : u = CUInt(Value)
+            Case DataType.REAL32 : u = BitConverter.ToUInt32(BitConverter.GetBytes(CSng(Value)), 0)
         End Select
         Words(i) = CUShort(u >> 16)
         Words(i + 1) = CUShort(u And &HFFFF)
@@ -258,13 +259,13 @@ Public Module PlcNativeApi
 
     Private Function FromWords(ValType As Integer, Words() As UShort, i As Integer) As Object
         Select Case ValType
-            Case 1 : Return CShort(If(Words(i) > 32767, Words(i) - 65536, Words(i)))
-            Case 2, 6 : Return Words(i)
+            Case DataType.INT16 : Return CShort(If(Words(i) > 32767, Words(i) - 65536, Words(i)))
+            Case DataType.UINT16, DataType.BIN16 : Return Words(i)
         End Select
         Dim u As UInteger = (CUInt(Words(i)) << 16) Or Words(i + 1)
         Select Case ValType
-            Case 3 : Return BitConverter.ToInt32(BitConverter.GetBytes(u), 0)
-            Case 5 : Return BitConverter.ToSingle(BitConverter.GetBytes(u), 0)
+            Case DataType.DINT32 : Return BitConverter.ToInt32(BitConverter.GetBytes(u), 0)
+            Case DataType.REAL32 : Return BitConverter.ToSingle(BitConverter.GetBytes(u), 0)
         End Select
         Return u
     End Function
