@@ -56,7 +56,7 @@ Public Class Form1
 
     Private Sub lstTagName_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstTagName.SelectedIndexChanged
         Dim i As Int16
-        Dim nRet As String
+        Dim nRet As Int16
         Dim strInfor As String = ""
         Dim sTagValue As String = ""
 
@@ -80,7 +80,7 @@ Public Class Form1
 
     Private Sub butDataSet_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butDataSet.Click
         Dim i As Int16
-        Dim nRet As String
+        Dim nRet As Int16
         Dim strInfor As String = ""
         Dim vWrite As String
         If lstTagName.Items.Count < 1 Then Exit Sub

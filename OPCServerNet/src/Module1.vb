@@ -180,7 +180,6 @@ Module Module1
         ' its loop. A handle of a read-only or unknown tag changes nothing, and DeviceErrInt stays
         ' 0.
         Dim I As Int16
-        Dim MyPlcIndex As UInt16
         DeviceErrInt = 0
         For I = 0 To MaxGrdIndex
             If Itemhandle = MyTag(I).Handle And MyTag(I).ReadWrite > eReadWrite.ReadOnly Then
@@ -238,7 +237,6 @@ Module Module1
     Public Sub PlcComm(ByVal PlcNum As UInt16)
         Dim lReturn As Int16
         Dim iCount As Int32
-        Dim DeviceErrInt As Int16
         Dim MyPlcDia As ModbusTCP.PlcClient.PlcMemory, MyPlcDiaW As ModbusTCP.PlcClient.PlcMemory
         Dim MyPlcStart As UInt16, MyPlcLength As UInt16, I As Int16
         Dim ItemData() As Object
@@ -413,11 +411,9 @@ NextPass:
         ' write carries .Station to address the device behind the unit.
         Dim lReturn As Int16
         Dim iCount As Int32
-        Dim DeviceErrInt As Int16
         Dim MyPlcDia As TransRtu.PlcClient.PlcMemory, MyPlcDiaW As TransRtu.PlcClient.PlcMemory
         Dim MyPlcStart As UInt16, MyPlcLength As UInt16, I As Int16
         Dim ItemData() As Object
-        Dim dtuStation As UInt16
 
         With MyPlc(DtuNum)
             Do
@@ -604,7 +600,6 @@ NextPass:
         ' above &H7FFFFFFF wrap negative: "FFFFFFFF" gives -1, while "FFFF" gives 65535.
         Dim I As Int32
         Dim iTempData As String
-        Dim iLen As Int32
         Dim iTemp As Int64
         Hex = UCase(Hex)
         For I = 1 To Len(Hex)
@@ -657,8 +652,8 @@ NextPass:
         strL = Mid(strTemp, 5, 4)
 
         '将高低字节转换为十进制有符号短整数型
-        ShtH = CInt(UintToInt16(HexToDec(strH)))
-        ShtL = CInt(UintToInt16(HexToDec(strL)))
+        ShtH = UintToInt16(HexToDec(strH))
+        ShtL = UintToInt16(HexToDec(strL))
 
         Return True
     End Function
@@ -713,12 +708,10 @@ NextPass:
         ' from the values already in the PLC. PLCs with a nonzero CommError or no write area are
         ' skipped.
         Dim MyTagIndex As UInt16, MyPlcIndex As UInt16
-        Dim ItemData As Int16
         Dim lReturn As Int16
         Dim ItemValueInt32 As Object = 0
         Dim ItemValueUint As Object = 0
         Dim ItemValueSng As Object = 0
-        Dim ItemTemp As Object = 0
         Dim FlagUpTag As Boolean
         For MyTagIndex = 0 To MaxGrdIndex
             FlagUpTag = False
@@ -769,12 +762,10 @@ NextPass:
     Public Function PlcToTag() As Boolean
         ' Copies PDR into read-only tags. Only changed values are reported to clients, with
         ' quality 192, the OPC good quality code.
-        Dim DeviceErrInt As Int32
         Dim MyTagIndex As UInt16, MyAddIndex As UInt16, MyPlcIndex As UInt16
-        Dim ItemData As Int16
         Dim lReturn As Int16
         Dim ItemValueInt32 As Object = 0, ItemValueUint As Object = 0, ItemValueSng As Object = 0
-        Dim ItemTemp As Object = 0, FlagUpTag As Boolean
+        Dim FlagUpTag As Boolean
         MyAddIndex = 0
         For MyTagIndex = 0 To MaxGrdIndex
             FlagUpTag = False
@@ -894,7 +885,7 @@ NextPass:
         Try
             reg = Registry.LocalMachine
             Dim runKey As RegistryKey = reg.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run")
-            runKey.SetValue(keyName, CObj(filePath))
+            runKey.SetValue(keyName, filePath)
             runKey.Close()
             reg.Close()
         Catch ex As Exception

@@ -38,7 +38,6 @@ Module Module3
             Try
                 DataServer = 0
                 If SerListen IsNot Nothing Then
-                    Client = New Socket(System.Net.Sockets.AddressFamily.InterNetwork, System.Net.Sockets.SocketType.Stream, System.Net.Sockets.ProtocolType.Tcp)
                     Client = SerListen.Accept()
                     If Client IsNot Nothing Then
                         Dim ipe As IPEndPoint = DirectCast(Client.RemoteEndPoint, IPEndPoint)
@@ -71,7 +70,6 @@ Module Module3
                 Data = Encoding.UTF8.GetString(bytes, 0, LenData)
                 If LenData = 0 Or UCase(Trim(Data)) = "STOP" Then
                     Exit Do
-                    Exit Sub
                 End If
                 Dim sdata As String = CalReData(Data)
                 Dim byteSend As Byte() = Encoding.UTF8.GetBytes(sdata)

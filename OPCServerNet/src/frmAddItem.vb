@@ -96,7 +96,6 @@ Public Class frmAddItem
         Dim I As Int16
         Dim Name As String
         Dim Cnt As UInt16
-        Dim PlcIndex As Short
         Dim DataType As Short
         Dim ReadWrite As Short
         Dim DataBit As Short
@@ -107,12 +106,11 @@ Public Class frmAddItem
         TagTotal = MaxGrdIndex + 1
 
         '参数转换
-        PlcIndex = PlcNum
-        If PlcIndex < 0 Then Exit Sub
+        If PlcNum < 0 Then Exit Sub
 
         DataType = cmbDataType.SelectedIndex
         ReadWrite = cmbReadWrite.SelectedIndex
-        Name = "PLC_" & PlcIndex + 1
+        Name = "PLC_" & PlcNum + 1
 
 
         If DataType > 1 Then
@@ -127,13 +125,13 @@ Public Class frmAddItem
         ' Int16 and Int32 step two per tag, Bool and Byte one; start 10, Int16, Num 2 gives index
         ' 14.
         MyTag(TagTotal).AddIndex = AddOfst + Num * DataBit
-        MyTag(TagTotal).PlcIndex = PlcIndex
+        MyTag(TagTotal).PlcIndex = PlcNum
 
         If Trim(txtTagName.Text) = "" Then '名称为空
             If MyTag(TagTotal).ReadWrite = eReadWrite.ReadOnly Then '只读
-                MyTag(TagTotal).Name = Name & "_" & StrMemory(MyPlc(PlcIndex).ReadArea) & CStr(MyPlc(PlcIndex).ReadAdd + MyTag(TagTotal).AddIndex)
+                MyTag(TagTotal).Name = Name & "_" & StrMemory(MyPlc(PlcNum).ReadArea) & CStr(MyPlc(PlcNum).ReadAdd + MyTag(TagTotal).AddIndex)
             Else '只写
-                MyTag(TagTotal).Name = Name & "_" & StrMemory(MyPlc(PlcIndex).WriteArea) & CStr(MyPlc(PlcIndex).WriteAdd + MyTag(TagTotal).AddIndex)
+                MyTag(TagTotal).Name = Name & "_" & StrMemory(MyPlc(PlcNum).WriteArea) & CStr(MyPlc(PlcNum).WriteAdd + MyTag(TagTotal).AddIndex)
             End If
         Else
             MyTag(TagTotal).Name = Name & "_" & Trim(txtTagName.Text)

@@ -102,7 +102,6 @@ Partial Public Class frmMain
         On Error Resume Next
 
         Dim i As Int16
-        Dim p As Int16
 
         txtLocalIP.Text = LocalIP.ToString
         txtLocalPort.Text = LocalPort.ToString
@@ -128,8 +127,7 @@ Partial Public Class frmMain
         ' Choosing the first PLC also fires cmbCurrPlc_SelectedIndexChanged, so UpPara runs
         ' through the event as well as through the call below.
         cmbCurrPlc.SelectedIndex = 0
-        p = cmbCurrPlc.SelectedIndex
-        Me.UpPara(p)
+        Me.UpPara(cmbCurrPlc.SelectedIndex)
 
         Return True
 
@@ -137,26 +135,22 @@ Partial Public Class frmMain
 
     Public Sub UpPara(ByVal plcnum As UInt16)
 
-        Dim p As Int16
-
-        p = plcnum
-
         ' Stored settings are used directly as list indexes, so each must be within the items of
         ' its combo box.
-        cmbProtocol.SelectedIndex = MyPlc(p).Protocol
-        txtRemoteIP.Text = MyPlc(p).IpAddress
-        txtRemotePort.Text = MyPlc(p).NetPort.ToString
-        txtStation.Text = MyPlc(p).Station.ToString
+        cmbProtocol.SelectedIndex = MyPlc(plcnum).Protocol
+        txtRemoteIP.Text = MyPlc(plcnum).IpAddress
+        txtRemotePort.Text = MyPlc(plcnum).NetPort.ToString
+        txtStation.Text = MyPlc(plcnum).Station.ToString
 
-        cmbReadArea.SelectedIndex = MyPlc(p).ReadArea
-        txtReadAdd.Text = MyPlc(p).ReadAdd.ToString
-        cmbWriteArea.SelectedIndex = MyPlc(p).WriteArea
-        txtWriteAdd.Text = MyPlc(p).WriteAdd.ToString
+        cmbReadArea.SelectedIndex = MyPlc(plcnum).ReadArea
+        txtReadAdd.Text = MyPlc(plcnum).ReadAdd.ToString
+        cmbWriteArea.SelectedIndex = MyPlc(plcnum).WriteArea
+        txtWriteAdd.Text = MyPlc(plcnum).WriteAdd.ToString
 
-        cmbRdExByte.SelectedIndex = MyPlc(p).ReadExByte
-        cmbRdExWord.SelectedIndex = MyPlc(p).ReadExWord
-        cmbWtExByte.SelectedIndex = MyPlc(p).WriteExByte
-        cmbWtExWord.SelectedIndex = MyPlc(p).WriteExWord
+        cmbRdExByte.SelectedIndex = MyPlc(plcnum).ReadExByte
+        cmbRdExWord.SelectedIndex = MyPlc(plcnum).ReadExWord
+        cmbWtExByte.SelectedIndex = MyPlc(plcnum).WriteExByte
+        cmbWtExWord.SelectedIndex = MyPlc(plcnum).WriteExWord
 
     End Sub
 
@@ -173,8 +167,6 @@ Partial Public Class frmMain
 
         Dim i As UInt16
         Dim p As Int16
-
-        Dim f As Boolean
 
         Me.Update_GrdData()
 
@@ -207,7 +199,7 @@ Partial Public Class frmMain
                 LastStatus = MinStatus
                 ' The entry just past the last grid tag carries the overall status code; it is
                 ' only pushed when the code changes, not on every tick.
-                f = UpdateTag(MyTag(MaxGrdIndex + 1).Handle, LastStatus, OPCQuality.OPC_QUALITY_GOOD)
+                UpdateTag(MyTag(MaxGrdIndex + 1).Handle, LastStatus, OPCQuality.OPC_QUALITY_GOOD)
                 MyTag(MaxGrdIndex + 1).Value = LastStatus
             End If
 
@@ -355,8 +347,6 @@ Partial Public Class frmMain
 
         Dim u As Int16
         Dim v As UInt16
-        Dim w As Int16
-        Dim s As String
 
         If grdData.CurrentCell Is Nothing Then Exit Sub
 
@@ -367,12 +357,9 @@ Partial Public Class frmMain
 
         '有数据项
 
-        w = MaxGrdIndex
-        If w < 0 Then Exit Sub
+        If MaxGrdIndex < 0 Then Exit Sub
 
-        s = "是否删除数据项:" & MyTag(u).Name & "?"
-
-        If MsgBox(s, MsgBoxStyle.Question + MsgBoxStyle.YesNo, "提示") <> MsgBoxResult.Yes Then Exit Sub
+        If MsgBox("是否删除数据项:" & MyTag(u).Name & "?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "提示") <> MsgBoxResult.Yes Then Exit Sub
 
         ' The tag is removed from the server before its slot is overwritten by the shift below.
         If MyTag(u).Handle <> 0 Then
@@ -589,9 +576,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub cmbCurrPlc_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cmbCurrPlc.SelectedIndexChanged
-        Dim p As Int16
-        p = cmbCurrPlc.SelectedIndex
-        Me.UpPara(p)
+        Me.UpPara(cmbCurrPlc.SelectedIndex)
     End Sub
 
     Private Sub cmbReadArea_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cmbReadArea.SelectedIndexChanged

@@ -27,7 +27,7 @@ Partial Public Class frmMain
         If grdData.Rows.Count < 1 Then
             Exit Sub
         End If
-        Dim Item As Short = CType(grdData.CurrentRow.Index, Short)
+        Dim Item As Short = grdData.CurrentRow.Index
         If Item < 0 Or Item > MaxGrdIndex Then
             Exit Sub
         End If
@@ -39,7 +39,7 @@ Partial Public Class frmMain
         If grdData.RowCount < 1 Then
             Exit Sub
         End If
-        Dim Item As Short = CType(grdData.CurrentRow.Index, Short)
+        Dim Item As Short = grdData.CurrentRow.Index
         If Item < 0 Or Item > MaxGrdIndex Then
             Exit Sub
         End If

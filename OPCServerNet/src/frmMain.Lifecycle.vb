@@ -64,12 +64,10 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub frmMain_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
-        Dim i As Boolean, j As Short
-        Dim CurrProc() As Process
+        Dim j As Short
 
         Me.WindowState = FormWindowState.Minimized
         Me.Hide()
-        CurrProc = Process.GetProcesses
         ' GetProcessesByName includes this process, so UBound > 0 means at least two copies are
         ' running. The newer copy then shows the message and ends itself.
         If UBound(Process.GetProcessesByName(LangRef(4686))) > 0 Then '是否已有同名程序运行
@@ -82,7 +80,7 @@ Partial Public Class frmMain
         Me.Width = 664
         Me.Text = LangRef(4796)
 
-        i = SetAutoRun(LangRef(4878), Application.StartupPath & LangRef(4934))
+        SetAutoRun(LangRef(4878), Application.StartupPath & LangRef(4934))
 
         StrReadWrite(0) = LangRef(4992) '读
         StrReadWrite(1) = LangRef(5000) '写
@@ -174,7 +172,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub frmMain_FormClosing(sender As System.Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        Dim i As Integer, j As MsgBoxResult
+        Dim j As MsgBoxResult
 
         ' FrmClsCmd 0 means the close came from the window itself, so the form is hidden to the
         ' tray instead of closing. Only the tray Exit item sets it to 1; a Windows shutdown or
@@ -197,7 +195,7 @@ Partial Public Class frmMain
         End If
         ' GUID and SvrName are filled only in timLoad_Tick, so this line relies on that tick
         ' having run.
-        i = UnregisterServer(GUID(0), SvrName(0))
+        UnregisterServer(GUID(0), SvrName(0))
         Call Para_Save()
         SysReg = False
     End Sub

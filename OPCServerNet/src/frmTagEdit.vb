@@ -9,13 +9,12 @@ Public Class frmTagEdit
         EditUp(EditTagIndex)
     End Sub
     Public Sub EditUp(ByVal Item As Short)
-        Dim Index As Short = Item
-        If Index < 0 Or Index > MaxGrdIndex Then
+        If Item < 0 Or Item > MaxGrdIndex Then
             Exit Sub
         End If
         ' Tags at or below ReadOnly cannot be edited, and the same test picks the read or write
         ' area below.
-        If MyTag(Index).ReadWrite <= eReadWrite.ReadOnly Then
+        If MyTag(Item).ReadWrite <= eReadWrite.ReadOnly Then
             txtData.ReadOnly = True
         Else
             txtData.ReadOnly = False
@@ -25,19 +24,19 @@ Public Class frmTagEdit
         Else
             txtTagName.ReadOnly = False
         End If
-        Dim mPlcIndex As UInt16 = MyTag(Index).PlcIndex
-        txtTagName.Text = MyTag(Index).Name
+        Dim mPlcIndex As UInt16 = MyTag(Item).PlcIndex
+        txtTagName.Text = MyTag(Item).Name
         ' Shown 1-based: PlcIndex 0 displays as "#1".
         labPlcIndex.Text = "#" & (mPlcIndex + 1)
-        If MyTag(Index).ReadWrite <= eReadWrite.ReadOnly Then
+        If MyTag(Item).ReadWrite <= eReadWrite.ReadOnly Then
             ' + binds tighter than &, so base and offset are added first: ReadAdd 100 with
             ' AddIndex 5 gives the prefix then "105".
-            labAddress.Text = StrMemory(MyPlc(mPlcIndex).ReadArea) & MyPlc(mPlcIndex).ReadAdd + MyTag(Index).AddIndex
+            labAddress.Text = StrMemory(MyPlc(mPlcIndex).ReadArea) & MyPlc(mPlcIndex).ReadAdd + MyTag(Item).AddIndex
         Else
-            labAddress.Text = StrMemory(MyPlc(mPlcIndex).WriteArea) & MyPlc(mPlcIndex).WriteAdd + MyTag(Index).AddIndex
+            labAddress.Text = StrMemory(MyPlc(mPlcIndex).WriteArea) & MyPlc(mPlcIndex).WriteAdd + MyTag(Item).AddIndex
         End If
-        labDataType.Text = StrDataType(MyTag(Index).DataType)
-        txtData.Text = Val(MyTag(Index).Value).ToString
+        labDataType.Text = StrDataType(MyTag(Item).DataType)
+        txtData.Text = Val(MyTag(Item).Value).ToString
     End Sub
 
     Private Sub butClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butClose.Click
